@@ -1,0 +1,82 @@
+''' <summary>
+''' Holds one cycle's description, steps and control settings, plus unsaved-change and error flags.
+''' </summary>
+Friend Class CycleInfo
+
+    Private mvarDescription As String
+    Private mvarSteps As Steps
+    Private mvarCycleControls As CycleControls
+    Private mvarTaskControls As TaskControls
+    Public bDirty As Boolean
+    Public bErrors As Boolean
+
+    Public Property TaskControls() As TaskControls
+        Get
+            TaskControls = mvarTaskControls
+        End Get
+        Set(ByVal Value As TaskControls)
+            mvarTaskControls = Value
+        End Set
+    End Property
+
+    Public Property CycleControls() As CycleControls
+        Get
+            CycleControls = mvarCycleControls
+        End Get
+        Set(ByVal Value As CycleControls)
+            mvarCycleControls = Value
+        End Set
+    End Property
+
+    Public Property Description() As String
+        Get
+            Description = mvarDescription
+        End Get
+        Set(ByVal Value As String)
+            mvarDescription = Value
+        End Set
+    End Property
+
+    Public Property Steps() As Steps
+        Get
+            ' Steps is created on first read, so this getter never returns Nothing.
+            If mvarSteps Is Nothing Then
+                mvarSteps = New Steps
+            End If
+            Steps = mvarSteps
+        End Get
+        Set(ByVal Value As Steps)
+            ' Assigning Nothing is allowed; the next read of Steps then builds a fresh, empty
+            ' Steps instead of returning Nothing.
+            mvarSteps = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Only the controls, description and flags get defaults here; Steps stays unset until first
+    ''' read.
+    ''' </summary>
+    Private Sub Class_Initialize_Renamed()
+        mvarCycleControls = New CycleControls
+        mvarTaskControls = New TaskControls
+        ' This placeholder text stays until a real description is assigned.
+        mvarDescription = "Undefined Cycle Description"
+        bDirty = False
+        bErrors = False
+    End Sub
+
+    Public Sub New()
+        MyBase.New()
+        Class_Initialize_Renamed()
+    End Sub
+    Private Sub Class_Terminate_Renamed()
+        'UPGRADE_NOTE: Object mvarTaskControls may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+        mvarTaskControls = Nothing
+        'UPGRADE_NOTE: Object mvarCycleControls may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+        mvarCycleControls = Nothing
+        'UPGRADE_NOTE: Object mvarSteps may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+        mvarSteps = Nothing
+    End Sub
+
+
+End Class
