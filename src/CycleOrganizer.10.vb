@@ -145,6 +145,56 @@ Partial Public Class CycleOrganizer
         txtStepName_KeyPress(txtStepName, New System.Windows.Forms.KeyPressEventArgs(Chr(13)))
     End Sub
 
+    Private Sub txtStepMonVarVal_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepMonVarVal.TextChanged
+        If Not bInitialise Then
+            Exit Sub
+        End If
+        txtStepMonVarVal.Tag = CurrentCycle() & "|" & CurrentStep()
+    End Sub
+
+    Private Sub txtStepExp_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepExp.TextChanged
+        If Not bInitialise Then
+            Exit Sub
+        End If
+        txtStepExp.Tag = CurrentCycle() & "|" & CurrentStep()
+    End Sub
+
+    Private Sub txtStepExp_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtStepExp.KeyPress
+        Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
+
+        With txtStepExp
+            If Not .Tag Is Nothing Then
+                Dim lPointer As Integer = InStr(1, .Tag, "|", CompareMethod.Text)
+                Dim lCycle As Integer = CInt(Strings.Left(.Tag, lPointer - 1))
+                Dim lStep As Integer = CInt(Mid(.Tag, lPointer + 1))
+                Select Case KeyAscii
+                    Case System.Windows.Forms.Keys.Escape
+                        .Text = COData.Cycles(lCycle).Steps(lStep).StepControls.Expression
+                        .Tag = Nothing
+                        KeyAscii = 0
+                    Case System.Windows.Forms.Keys.Enter
+                        ' The expression ends the step, so a change is a change of structure.
+                        If COData.Cycles(lCycle).Steps(lStep).StepControls.Expression <> Trim(.Text) Then
+                            COData.Cycles(lCycle).Steps(lStep).StepControls.Expression = Trim(.Text)
+                            CycleDirty(lCycle, True)
+                            .SelectAll()
+                        End If
+                        .Tag = Nothing
+                        KeyAscii = 0
+                End Select
+            End If
+        End With
+
+        eventArgs.KeyChar = Chr(KeyAscii)
+        If KeyAscii = 0 Then
+            eventArgs.Handled = True
+        End If
+
+    End Sub
+    Private Sub txtStepExp_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepExp.Leave
+        txtStepExp_KeyPress(txtStepExp, New System.Windows.Forms.KeyPressEventArgs(Chr(13)))
+    End Sub
+
     Private Sub txtStepOpt_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepOpt.TextChanged
         If Not bInitialise Then
             Exit Sub

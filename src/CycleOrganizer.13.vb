@@ -135,8 +135,8 @@ Partial Public Class CycleOrganizer
                   ' by their full path (GetPath).
                   .Add(vVars(lIndex), oVar.Value("CurrentUnits"), oVar.Units("CurrentUnits"), oVar.Spec)
                   .Item(vVars(lIndex)).BaseUOM = oVar.Units("BaseUnits")
-                  .Item(vVars(lIndex)).UOMMult = AMCurrentVars.GetUOMMultiplier(oVar.GetPath, oVar.Units("CurrentUnits"))
-                  .Item(vVars(lIndex)).UOMOffset = AMCurrentVars.GetUOMOffset(oVar.GetPath, oVar.Units("CurrentUnits"))
+                  .Item(vVars(lIndex)).UOMMult = GetUOMMultiplier(ControlContext, oVar.GetPath, oVar.Units("CurrentUnits"))
+                  .Item(vVars(lIndex)).UOMOffset = GetUOMOffset(ControlContext, oVar.GetPath, oVar.Units("CurrentUnits"))
 
                 End If
 
@@ -224,7 +224,7 @@ Partial Public Class CycleOrganizer
   ''' <summary>
   ''' The menu item's Tag selects the action. Only "AddVariables" and "DeleteVariables" do anything.
   ''' </summary>
-  Private Sub mnuVarItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddVariables.Click, mnuDeleteVariables.Click
+  Private Sub mnuVarItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddVariables.Click, mnuDeleteVariables.Click, mnuAddVar.Click, mnuDeleteVar.Click
 
     '****************************************************
     ' Purpose: Handles all events from the variable
@@ -236,6 +236,52 @@ Partial Public Class CycleOrganizer
 
     HandleVariableMenuItem(CType(tsiItem.Tag, String))
 
+  End Sub
+
+  ''' <summary>
+  ''' Copies the selected variables of the current step to cManipClipboard, keyed by path.
+  ''' </summary>
+  Private Sub mnuCopyVar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCopyVar.Click
+
+    With COData.Cycles(CurrentCycle).Steps(CurrentStep).Manipulated
+      cManipClipboard.Clear()
+      ' As for deleting, selected rows win over selected cells and row 0 holds the headers.
+      If grdManip.Selected.Rows.Count > 0 Then
+        For Each oRow As UltraGridRow In grdManip.Selected.Rows
+          If oRow.Index > 0 Then cManipClipboard(.Item(oRow.Index).VarPath) = .Item(oRow.Index)
+        Next oRow
+      Else
+        For Each oCell As UltraGridCell In grdManip.Selected.Cells
+          If oCell.Row.Index > 0 Then cManipClipboard(.Item(oCell.Row.Index).VarPath) = .Item(oCell.Row.Index)
+        Next oCell
+      End If
+    End With
+
+  End Sub
+
+  ''' <summary>
+  ''' Adds a copy of each clipboard variable that the current step does not manipulate yet.
+  ''' </summary>
+  Private Sub mnuPasteVar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPasteVar.Click
+
+    Dim bChanged As Boolean = False
+
+    For Each oManip As ManipVar In cManipClipboard.Values
+      With COData.Cycles(CurrentCycle).Steps(CurrentStep).Manipulated
+        If Not .Exists(oManip.VarPath) Then
+          If Not bChanged Then CycleDirty(CurrentCycle, True)
+          bChanged = True
+          .AddCopy(oManip)
+        End If
+      End With
+    Next oManip
+
+    If bChanged Then BuildManipulated(CurrentStep, CurrentCycle)
+
+  End Sub
+
+  Private Sub mnuPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPrintVar.Click, mnuInteractionsPrint.Click
+    PrintView()
   End Sub
 
   Private Sub PrintView()

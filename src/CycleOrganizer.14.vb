@@ -54,6 +54,24 @@ Partial Public Class CycleOrganizer
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Widens the lower or upper bound of every variable of the same type as sVarPath, in sUnits,
+    ''' so that dValue lies within them. A bound that already takes the value is left alone.
+    ''' </summary>
+    Private Sub ModifyBounds(ByVal sVarPath As String, ByVal dValue As Double, ByVal sUnits As String)
+        Dim oVar As Object
+        Dim sType As String
+
+        If bIsCSS Then sVarPath = Replace(cCSSSpecVars(sVarPath), "*", "1")
+        sType = oFlow.Resolve(sVarPath).TypeName
+        For Each oVar In oFlow.FindMatchingVariables("~")
+            If oVar.TypeName = sType Then
+                If dValue < oVar.Lower(sUnits) Then oVar.Lower(sUnits) = dValue
+                If dValue > oVar.Upper(sUnits) Then oVar.Upper(sUnits) = dValue
+            End If
+        Next
+    End Sub
+
     Private Function CurrentCycle() As Integer
         'PURPOSE: Identifes the current cycle tab
         If Not tbsCycles.SelectedTab Is Nothing Then

@@ -70,7 +70,7 @@ Partial Public Class CycleOrganizer
         End Try
         ' Set on the cell rather than the column because valid units differ per variable.
         oGrid.Rows(iRow).Cells(iCol).ValueList = vlCol
-        oGrid.Rows(iRow).Cells(iCol).Style = ColumnStyle.DropDownList
+        oGrid.Rows(iRow).Cells(iCol).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList
         oGrid.DisplayLayout.Bands(0).Columns(iCol).ButtonDisplayStyle = ButtonDisplayStyle.OnCellActivate
         oGrid = Nothing
     End Sub
@@ -102,7 +102,7 @@ Partial Public Class CycleOrganizer
         End Try
         ' Set on the whole column because every row offers the same ramp choices.
         oGrid.DisplayLayout.Bands(0).Columns(iCol).ValueList = vlCol
-        oGrid.DisplayLayout.Bands(0).Columns(iCol).Style = ColumnStyle.DropDownList
+        oGrid.DisplayLayout.Bands(0).Columns(iCol).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList
         oGrid.DisplayLayout.Bands(0).Columns(iCol).ButtonDisplayStyle = ButtonDisplayStyle.OnCellActivate
         oGrid = Nothing
     End Sub

@@ -319,6 +319,51 @@ Partial Public Class CycleOrganizer
         End If
     End Sub
 
+    Private Sub grdInteraction_AfterCellListCloseUp(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.CellEventArgs) Handles grdInteraction.AfterCellListCloseUp
+        ' Row X is interaction X and column N is step N. The picked step and this step become
+        ' partners in that interaction, and their former partners lose it.
+        Dim iCycle As Integer = CurrentCycle()
+        Dim iStep As Integer = e.Cell.Column.Index
+        Dim X As Integer = e.Cell.Row.Index
+        Dim iPartner As Integer
+
+        Try
+            If IsNumeric(e.Cell.Text) Then iPartner = CInt(e.Cell.Text)
+            With COData.Cycles(iCycle).Steps
+                If iPartner = Math.Abs(.Item(iStep).Interactions(X).InteractingStep) Then Exit Sub
+                If .Item(iStep).Interactions(X).InteractingStep <> 0 Then .Item(Math.Abs(.Item(iStep).Interactions(X).InteractingStep)).Interactions(X).InteractingStep = 0
+                If iPartner <> 0 Then
+                    If .Item(iPartner).Interactions(X).InteractingStep <> 0 Then .Item(Math.Abs(.Item(iPartner).Interactions(X).InteractingStep)).Interactions(X).InteractingStep = 0
+                    .Item(iPartner).Interactions(X).InteractingStep = iStep
+                End If
+                .Item(iStep).Interactions(X).InteractingStep = iPartner
+            End With
+
+            ' As for a new step dependency: check, rebuild, then bring the times into line.
+            CycleDirty(iCycle, True)
+            COData.CheckInteractions(iCycle)
+            BuildInteractions(iCycle)
+            COData.CheckTimes(iCycle, Me.ControlContext, AMCurrentVars)
+            BuildManipulated(CurrentStep, iCycle)
+            bStepUpdate = True
+            BuildStepControl(CurrentStep, iCycle)
+            bStepUpdate = False
+        Catch ex As Exception
+            DisplayError("grdInteraction_AfterCellListCloseUp")
+        End Try
+    End Sub
+
+    Private Sub grdInteraction_DoubleClickCell(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.DoubleClickCellEventArgs) Handles grdInteraction.DoubleClickCell
+        ' Only the partner cells can be edited; the header row and column are disabled.
+        If e.Cell.Activation = Activation.AllowEdit Then grdInteraction.PerformAction(UltraGridAction.EnterEditMode)
+    End Sub
+
+    Private Sub grdInteraction_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles grdInteraction.MouseDown
+        If e.Button = Windows.Forms.MouseButtons.Right Then
+            ContextPrintI.Show(grdInteraction, e.X, e.Y)
+        End If
+    End Sub
+
 #End Region
 
 End Class

@@ -151,6 +151,7 @@ Partial Public Class CycleOrganizer
     ''' logically held down.
     ''' </summary>
     Private Declare Unicode Sub keybd_event Lib "user32.dll" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Integer, ByVal dwExtraInfo As Integer)
+    Private Declare Unicode Function SetWindowText Lib "user32.dll" Alias "SetWindowTextW" (ByVal hWnd As Integer, ByVal lpString As String) As Integer
     Private tempValue As String
 
 End Class

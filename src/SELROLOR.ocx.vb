@@ -79,7 +79,7 @@ Partial Public Class CycleOrganizer
                         End If
                     End If
                     If MsgBoxValue = MsgBoxResult.No Then
-                        For Each oInteraction As Interaction In COData.Interactions
+                        For Each oInteraction As Interaction_Renamed In COData.Interactions
                             ' The new step is iFrom + fAdd.Button. Interactions.Item(X) is read by
                             ' interaction position in every step, so an unreplicated step needs
                             ' one zero entry per interaction before AdjustIntAdd walks them.
@@ -119,7 +119,7 @@ Partial Public Class CycleOrganizer
                     ' empty step 1 with a zero entry per interaction.
                     If COData.Cycles(CurrentCycle()).Steps.Count = 0 Then
                         COData.Cycles(CurrentCycle()).Steps.Add(0)
-                        For Each oInteraction As Interaction In COData.Interactions
+                        For Each oInteraction As Interaction_Renamed In COData.Interactions
                             COData.Cycles(CurrentCycle()).Steps.Item(1).Interactions.Add(oInteraction.BlockPath, 0)
                         Next
                     End If
@@ -268,6 +268,10 @@ Partial Public Class CycleOrganizer
         Catch ex As Exception
             DisplayError("DisplayStep")
         End Try
+    End Sub
+    Private Sub mnuStepItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuControl.Click, mnuManipulated.Click, mnuInteractions.Click, mnuOther.Click, mnuAddStep.Click, mnuDeleteStep.Click
+        ' Each menu item's Tag names the command, as on the toolbar's step menu.
+        HandleStepMenuItem(CStr(DirectCast(sender, ToolStripMenuItem).Tag))
     End Sub
     Private Sub tbsSteps_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles tbsSteps.MouseDown
         If eventArgs.Button = System.Windows.Forms.MouseButtons.Right Then
@@ -426,6 +430,24 @@ Partial Public Class CycleOrganizer
         End Try
     End Sub
 
+    Private Sub optStepControl_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optStepControl_0.CheckedChanged, optStepControl_1.CheckedChanged, optStepControl_2.CheckedChanged, optStepControl_3.CheckedChanged, optStepControl_4.CheckedChanged
+        Dim optSender As RadioButton = eventSender
+        If bInitialise = False Then Exit Sub
+        If bStepUpdate Or bCycleUpdate Or Not optSender.Checked Then Exit Sub
+
+        ' The option's name ends in the Controlled code it stands for, 0 to 4.
+        COData.Cycles(CurrentCycle()).Steps(CurrentStep()).StepControls.Controlled = CInt(Strings.Right(optSender.Name, 1))
+        CycleDirty(CurrentCycle(), True)
+        bStepUpdate = True
+        BuildStepControl(CurrentStep(), CurrentCycle())
+        bStepUpdate = False
+    End Sub
+
+    Private Sub lblRefInt_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lblRefInt.DoubleClick
+        ' Shows the step that times this one.
+        tbsSteps.SelectedIndex = COData.Cycles(CurrentCycle()).Steps(CurrentStep()).RefStep - 1
+    End Sub
+
     'Manipulated Grid subroutines
     Private Sub BuildManipulated(ByVal StepNum As Integer, ByVal CycleNum As Integer)
         Try
@@ -522,6 +544,72 @@ Partial Public Class CycleOrganizer
             End If
             System.Windows.Forms.Application.DoEvents()
         Next
+    End Sub
+
+    'Interactions Grid subroutines
+    ''' <summary>
+    ''' One row per flowsheet interaction and one column per step; each cell shows the step's
+    ''' partner in that interaction and offers the other steps in its list.
+    ''' </summary>
+    Private Sub BuildInteractions(ByVal CycleNum As Integer)
+        Try
+            Dim X As Integer, lStep As Integer
+            Dim vlCol As Infragistics.Win.ValueList
+
+            With grdInteraction
+                .Visible = False
+                If COData.Interactions.Count = 0 Then Exit Sub
+
+                .DataSource = VariantType.Null
+                .Layouts.Clear()
+                .DataSource = GetUnderlyingDatatable(COData.Interactions.Count + 1, COData.Cycles(CycleNum).Steps.Count + 1)
+                .Refresh()
+                PresetGrid(grdInteraction, 1, 1)
+
+                DecorateCells(.Rows(0).Cells(0), "Interaction", True)
+                For lStep = 1 To COData.Cycles(CycleNum).Steps.Count
+                    DecorateCells(.Rows(0).Cells(lStep), "Step " & lStep, True)
+                    If .DisplayLayout.ValueLists.Exists("Step " & lStep) Then
+                        vlCol = .DisplayLayout.ValueLists("Step " & lStep)
+                    Else
+                        vlCol = .DisplayLayout.ValueLists.Add("Step " & lStep)
+                    End If
+                    vlCol.ValueListItems.Clear()
+                    vlCol.ValueListItems.Add(sNone, sNone)
+                    For X = 1 To COData.Cycles(CycleNum).Steps.Count
+                        If X <> lStep Then vlCol.ValueListItems.Add(CStr(X), CStr(X))
+                    Next
+                    .DisplayLayout.Bands(0).Columns(lStep).ValueList = vlCol
+                    .DisplayLayout.Bands(0).Columns(lStep).Style = ColumnStyle.DropDownList
+                Next
+
+                For X = 1 To COData.Interactions.Count
+                    DecorateCells(.Rows(X).Cells(0), COData.Interactions(X).BlockPath, True)
+                    For lStep = 1 To COData.Cycles(CycleNum).Steps.Count
+                        With COData.Cycles(CycleNum).Steps(lStep).Interactions(X)
+                            DecorateCells(grdInteraction.Rows(X).Cells(lStep), IIf(.InteractingStep = 0, sNone, CStr(Abs(.InteractingStep))), False)
+                        End With
+                    Next
+                Next
+                ResizeGrid(grdInteraction)
+                .Visible = True
+            End With
+        Catch ex As Exception
+            DisplayError("BuildInteractions")
+        End Try
+    End Sub
+
+    'Other Frame subroutines
+    Private Sub BuildStepOptions(ByVal StepNum As Integer, ByVal CycleNum As Integer)
+        With COData.Cycles(CycleNum).Steps(StepNum).Others
+            chkStepOpt1.CheckState = IIf(.ExecuteScript, CheckState.Checked, CheckState.Unchecked)
+            txtStepOpt.Text = .ScriptName
+            txtStepOpt.Tag = Nothing
+            ' The script name is only editable while the script option is on.
+            lblStepOpt.Enabled = .ExecuteScript
+            txtStepOpt.Enabled = .ExecuteScript
+            chkStepOpt2.CheckState = IIf(.TakeSnapshot, CheckState.Checked, CheckState.Unchecked)
+        End With
     End Sub
 
 End Class

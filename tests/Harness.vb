@@ -1,0 +1,182 @@
+Option Strict Off
+
+Imports System.Reflection
+
+''' <summary>
+''' A copy of a sample flowsheet with the control shown on its organizer block, as the example
+''' joins them. Dialogs the control raises are answered from Dialogs.
+''' </summary>
+Friend Class Session
+    Implements IDisposable
+
+    Public ReadOnly FilePath As String
+    Public App As Host.Application
+    Public Block As Object
+    Public Organizer As SELROLOR.CycleOrganizer
+    Public Window As Form
+
+    Public Sub New(ByVal Sample As String, Optional ByVal Edit As Func(Of String, String) = Nothing, Optional ByVal BlockPath As String = "CO")
+        FilePath = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".flowsheet")
+        Dim sText As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Sample))
+        IO.File.WriteAllText(FilePath, If(Edit Is Nothing, sText, Edit(sText)))
+        Dialogs.Start()
+        Show(BlockPath)
+    End Sub
+
+    ''' <summary>Opens the file and shows the control on the block, as the example does.</summary>
+    Public Sub Show(Optional ByVal BlockPath As String = "CO")
+        App = Host.Application.Open(FilePath)
+        Block = App.Simulation.Flowsheet.Resolve(BlockPath)
+        Organizer = New SELROLOR.CycleOrganizer With {.Dock = DockStyle.Fill}
+        Window = New Form With {.Size = New Drawing.Size(520, 460)}
+        Window.Controls.Add(Organizer)
+        Window.Show()
+        Organizer.ControlContext = Block
+        Pump()
+    End Sub
+
+    ''' <summary>Closes as the example does: the control's store prompt, then the file is saved.</summary>
+    Public Sub Close()
+        If Organizer.ControlContext IsNot Nothing Then Organizer.ControlContext = Nothing
+        App.Save()
+        Window.Dispose()
+    End Sub
+
+    ''' <summary>The control's cycle data.</summary>
+    Public ReadOnly Property Data() As SELROLOR.CycleData
+        Get
+            Return GetType(SELROLOR.CycleOrganizer).GetField("COData", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Organizer)
+        End Get
+    End Property
+
+    Public ReadOnly Property Flowsheet() As Object
+        Get
+            Return App.Simulation.Flowsheet
+        End Get
+    End Property
+
+    ''' <summary>The text of task Name in the flowsheet, Nothing when there is none.</summary>
+    Public Function TaskText(ByVal Name As String) As String
+        For Each oTask As Object In Flowsheet.Tasks
+            If oTask.Name = Name Then Return oTask.Text
+        Next
+        Return Nothing
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Window.IsDisposed Then
+            Dialogs.Answer("No")
+            Close()
+        End If
+        Dialogs.Stop()
+        IO.File.Delete(FilePath)
+    End Sub
+
+End Class
+
+''' <summary>
+''' Acts as the user: keys, focus changes, clicks and double-clicks through the controls' own
+''' event raisers.
+''' </summary>
+Friend Module User
+
+    Public Sub Raise(ByVal Target As Object, ByVal Name As String, ByVal Args As EventArgs)
+        Dim oType As Type = Target.GetType()
+        Do Until oType.GetMethod("On" & Name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly) IsNot Nothing
+            oType = oType.BaseType
+        Loop
+        oType.GetMethod("On" & Name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly).Invoke(Target, {Args})
+        Pump()
+    End Sub
+
+    ''' <summary>Types Text into the box and presses Enter.</summary>
+    Public Sub Enter(ByVal Box As Control, ByVal Text As String)
+        Box.Text = Text
+        Raise(Box, "KeyPress", New KeyPressEventArgs(ChrW(13)))
+    End Sub
+
+    Public Sub Escape(ByVal Box As Control)
+        Raise(Box, "KeyPress", New KeyPressEventArgs(ChrW(27)))
+    End Sub
+
+    Public Sub Pump()
+        For i As Integer = 1 To 5
+            Application.DoEvents()
+        Next
+    End Sub
+
+End Module
+
+''' <summary>
+''' Answers modal dialogs in turn: a button text (e.g. "Yes", "No", "OK") or an action on the
+''' form. Every dialog's text is kept in Seen; a dialog nobody answered is closed with its last
+''' button and noted in Unexpected.
+''' </summary>
+Friend Module Dialogs
+
+    Private ReadOnly mAnswers As New Queue(Of Object)
+    Public ReadOnly Seen As New List(Of String)
+    Public ReadOnly Unexpected As New List(Of String)
+    Private WithEvents mPoll As Timer
+    Private ReadOnly mDone As New HashSet(Of Form)
+
+    Public Sub Start()
+        mAnswers.Clear()
+        Seen.Clear()
+        Unexpected.Clear()
+        mDone.Clear()
+        mPoll = New Timer With {.Interval = 50}
+        mPoll.Start()
+    End Sub
+
+    Public Sub [Stop]()
+        mPoll.Dispose()
+    End Sub
+
+    Public Sub Answer(ParamArray Answers() As Object)
+        For Each oAnswer As Object In Answers
+            mAnswers.Enqueue(oAnswer)
+        Next
+    End Sub
+
+    ''' <summary>True when a dialog containing Text was shown.</summary>
+    Public Function Shown(ByVal Text As String) As Boolean
+        Return Seen.Exists(Function(s) s.Contains(Text))
+    End Function
+
+    Private Sub mPoll_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mPoll.Tick
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If oForm.Modal And oForm.Visible And Not mDone.Contains(oForm) Then
+                mDone.Add(oForm)
+                Dim fText As FieldInfo = oForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Dim sText As String = oForm.Text & ": " & If(fText Is Nothing, String.Join(" ", oForm.Controls.Cast(Of Control).Select(Function(c) c.Text)), CStr(fText.GetValue(oForm)))
+                Seen.Add(sText)
+                If mAnswers.Count = 0 Then
+                    Unexpected.Add(sText)
+                    Click(oForm, Nothing)
+                ElseIf TypeOf mAnswers.Peek() Is String Then
+                    Click(oForm, mAnswers.Dequeue())
+                Else
+                    CType(mAnswers.Dequeue(), Action(Of Form))(oForm)
+                End If
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Clicks the button of that text anywhere on the form, or its last button.</summary>
+    Public Sub Click(ByVal oForm As Form, ByVal sButton As String)
+        Dim oButtons As New List(Of Button)
+        Dim oStack As New Stack(Of Control)(oForm.Controls.Cast(Of Control))
+        Do While oStack.Count > 0
+            Dim oControl As Control = oStack.Pop()
+            If TypeOf oControl Is Button Then oButtons.Add(oControl)
+            For Each oChild As Control In oControl.Controls
+                oStack.Push(oChild)
+            Next
+        Loop
+        Dim oButton As Button = oButtons.Find(Function(b) b.Text.Replace("&", "") = sButton)
+        If oButton Is Nothing Then oButton = oButtons.Last()
+        oButton.PerformClick()
+    End Sub
+
+End Module
