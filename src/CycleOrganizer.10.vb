@@ -226,13 +226,15 @@ Partial Public Class CycleOrganizer
                                     MsgBox("Invalid script name given" & vbNewLine & vbNewLine & "Original name restored.", MsgBoxStyle.Exclamation, "Step Script Name")
                                     .Text = COData.Cycles(lCycle).Steps(lStep).Others.ScriptName
                                 Else
-                                    Err.Clear()
-                                    ' ScriptAvail ends up empty when the lookup reports an error
-                                    ' through Err, which is read as the name not yet existing.
-                                    ' Otherwise the user is asked whether to reuse the existing
-                                    ' script.
-                                    Dim ScriptAvail As String = oFlow.GetScriptText(.Text)
-                                    If Err.Number Then ScriptAvail = "" Else ScriptAvail = "OK"
+                                    ' ScriptAvail ends up empty when the lookup fails, which is
+                                    ' read as the name not yet existing. Otherwise the user is
+                                    ' asked whether to reuse the existing script.
+                                    Dim ScriptAvail As String = "OK"
+                                    Try
+                                        oFlow.GetScriptText(.Text)
+                                    Catch
+                                        ScriptAvail = ""
+                                    End Try
                                     If ScriptAvail = "" Then
                                         COData.Cycles(lCycle).Steps(lStep).Others.ScriptName = .Text
                                         CycleDirty(lCycle, True)

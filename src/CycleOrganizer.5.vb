@@ -361,16 +361,15 @@ Partial Public Class CycleOrganizer
                 Exit Function
             End If
 
-            Err.Clear()
             Try
-                ' The script counts as present when GetScriptText returns with Err.Number at zero.
-                ' An exception goes to the Catch and rejects the name.
-                sSource = oFlow.GetScriptText(txtStepOpt.Text)
-                If Err.Number Then
-                    sSource = ""
-                Else
+                ' The script counts as present when GetScriptText returns; when it fails, the name
+                ' is free for a new script.
+                Try
+                    sSource = oFlow.GetScriptText(txtStepOpt.Text)
                     sSource = "OK"
-                End If
+                Catch
+                    sSource = ""
+                End Try
 
                 If sSource = "" Then
                     ' OK to create the script

@@ -4,7 +4,8 @@ Imports System.Reflection
 
 ''' <summary>
 ''' A copy of a sample flowsheet with the control shown on its organizer block, as the example
-''' joins them. Dialogs the control raises are answered from Dialogs.
+''' joins them. Dialogs the control raises are answered from Dialogs; what the host prints is kept
+''' in Output. Disposing closes without storing and fails on a dialog nobody expected.
 ''' </summary>
 Friend Class Session
     Implements IDisposable
@@ -14,11 +15,14 @@ Friend Class Session
     Public Block As Object
     Public Organizer As SELROLOR.CycleOrganizer
     Public Window As Form
+    Private ReadOnly mOutput As New IO.StringWriter
+    Private ReadOnly mConsole As IO.TextWriter = Console.Out
 
     Public Sub New(ByVal Sample As String, Optional ByVal Edit As Func(Of String, String) = Nothing, Optional ByVal BlockPath As String = "CO")
         FilePath = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".flowsheet")
         Dim sText As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Sample))
         IO.File.WriteAllText(FilePath, If(Edit Is Nothing, sText, Edit(sText)))
+        Console.SetOut(mOutput)
         Dialogs.Start()
         Show(BlockPath)
     End Sub
@@ -49,6 +53,13 @@ Friend Class Session
         End Get
     End Property
 
+    ''' <summary>What the host printed: messages and help requests.</summary>
+    Public ReadOnly Property Output() As String
+        Get
+            Return mOutput.ToString()
+        End Get
+    End Property
+
     Public ReadOnly Property Flowsheet() As Object
         Get
             Return App.Simulation.Flowsheet
@@ -64,12 +75,19 @@ Friend Class Session
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Not Window.IsDisposed Then
-            Dialogs.Answer("No")
-            Close()
-        End If
-        Dialogs.Stop()
-        IO.File.Delete(FilePath)
+        Dim sUnexpected As String
+        Try
+            If Not Window.IsDisposed Then
+                Dialogs.Answer("No")
+                Close()
+            End If
+        Finally
+            sUnexpected = String.Join(vbNewLine, Dialogs.Unexpected)
+            Dialogs.Stop()
+            Console.SetOut(mConsole)
+            IO.File.Delete(FilePath)
+        End Try
+        Assert.True(sUnexpected = "", "Unexpected dialogs: " & sUnexpected)
     End Sub
 
 End Class
@@ -120,23 +138,28 @@ Friend Module Dialogs
     Private WithEvents mPoll As Timer
     Private ReadOnly mDone As New HashSet(Of Form)
 
+    ''' <summary>Starts answering on this thread; answers given before are kept.</summary>
     Public Sub Start()
-        mAnswers.Clear()
-        Seen.Clear()
-        Unexpected.Clear()
-        mDone.Clear()
         mPoll = New Timer With {.Interval = 50}
         mPoll.Start()
     End Sub
 
     Public Sub [Stop]()
         mPoll.Dispose()
+        mAnswers.Clear()
+        Seen.Clear()
+        Unexpected.Clear()
+        mDone.Clear()
     End Sub
 
     Public Sub Answer(ParamArray Answers() As Object)
         For Each oAnswer As Object In Answers
             mAnswers.Enqueue(oAnswer)
         Next
+    End Sub
+
+    Public Sub Answer(ByVal Action As Action(Of Form))
+        mAnswers.Enqueue(Action)
     End Sub
 
     ''' <summary>True when a dialog containing Text was shown.</summary>
@@ -151,14 +174,19 @@ Friend Module Dialogs
                 Dim fText As FieldInfo = oForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Dim sText As String = oForm.Text & ": " & If(fText Is Nothing, String.Join(" ", oForm.Controls.Cast(Of Control).Select(Function(c) c.Text)), CStr(fText.GetValue(oForm)))
                 Seen.Add(sText)
-                If mAnswers.Count = 0 Then
-                    Unexpected.Add(sText)
-                    Click(oForm, Nothing)
-                ElseIf TypeOf mAnswers.Peek() Is String Then
-                    Click(oForm, mAnswers.Dequeue())
-                Else
-                    CType(mAnswers.Dequeue(), Action(Of Form))(oForm)
-                End If
+                Try
+                    If mAnswers.Count = 0 Then
+                        Unexpected.Add(sText)
+                        Click(oForm, Nothing)
+                    ElseIf TypeOf mAnswers.Peek() Is String Then
+                        Click(oForm, mAnswers.Dequeue())
+                    Else
+                        CType(mAnswers.Dequeue(), Action(Of Form))(oForm)
+                    End If
+                Catch ex As Exception
+                    Unexpected.Add(ex.ToString())
+                    oForm.Close()
+                End Try
             End If
         Next
     End Sub
