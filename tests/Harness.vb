@@ -107,6 +107,11 @@ Friend Module User
         Pump()
     End Sub
 
+    ''' <summary>Clicks a check box or label, as the mouse does.</summary>
+    Public Sub Click(ByVal Target As Control)
+        Raise(Target, "Click", EventArgs.Empty)
+    End Sub
+
     ''' <summary>Types Text into the box and presses Enter.</summary>
     Public Sub Enter(ByVal Box As Control, ByVal Text As String)
         Box.Text = Text
@@ -121,6 +126,49 @@ Friend Module User
         For i As Integer = 1 To 5
             Application.DoEvents()
         Next
+    End Sub
+
+    ''' <summary>Types Text into a grid cell and commits it.</summary>
+    Public Sub TypeCell(ByVal Grid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal Row As Integer, ByVal Col As Integer, ByVal Text As String)
+        Dim dgv As DataGridView = Grid.Inner
+        dgv.CurrentCell = dgv(Col, Row)
+        dgv.BeginEdit(True)
+        dgv.EditingControl.Text = Text
+        dgv.EndEdit()
+        Pump()
+    End Sub
+
+    ''' <summary>Picks the item Text from a grid cell's list.</summary>
+    Public Sub PickCell(ByVal Grid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal Row As Integer, ByVal Col As Integer, ByVal Text As String)
+        Dim dgv As DataGridView = Grid.Inner
+        dgv.CurrentCell = dgv(Col, Row)
+        dgv.BeginEdit(True)
+        Dim oList As ComboBox = dgv.EditingControl
+        oList.DroppedDown = True
+        oList.SelectedIndex = oList.FindStringExact(Text)
+        oList.DroppedDown = False
+        If Not Grid.IsDisposed AndAlso dgv.IsCurrentCellInEditMode Then dgv.EndEdit()
+        Pump()
+    End Sub
+
+    ''' <summary>Presses and releases a mouse button (1 left, 2 right) on the grid at a cell.</summary>
+    Public Sub ClickCell(ByVal Grid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal Row As Integer, ByVal Col As Integer, Optional ByVal Button As Integer = 1, Optional ByVal Twice As Boolean = False)
+        Dim dgv As DataGridView = Grid.Inner
+        Dim oCell As Drawing.Rectangle = dgv.GetCellDisplayRectangle(Col, Row, False)
+        Dim lPoint As New IntPtr(((oCell.Y + oCell.Height \ 2) << 16) Or (oCell.X + oCell.Width \ 2))
+        Dim oWndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim iDown As Integer = If(Button = 1, &H201, &H204)
+        For Each iMessage As Integer In If(Twice, {iDown, iDown + 1, iDown + 2, iDown + 1}, {iDown, iDown + 1})
+            oWndProc.Invoke(dgv, {Message.Create(dgv.Handle, iMessage, New IntPtr(If(iMessage = iDown + 1, 0, Button)), lPoint)})
+        Next
+        Pump()
+    End Sub
+
+    ''' <summary>Runs Action with every dialog it opens answered in turn.</summary>
+    Public Sub WithAnswers(ByVal Action As Action, ParamArray Answers() As Object)
+        Dialogs.Answer(Answers)
+        Action()
+        Pump()
     End Sub
 
 End Module
