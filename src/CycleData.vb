@@ -319,9 +319,10 @@ Friend Class CycleData
 
 #Region "Tasks"
     ''' <summary>
-    ''' Writes the task "Cycle&lt;n&gt;" into the flowsheet from the cycle's data, in base units, and
-    ''' marks the cycle generated and active. A step whose end cannot be written is reported through
-    ''' the host's messages, marks the cycle's errors and nothing is written.
+    ''' Writes the task "Cycle&lt;n&gt;" into the flowsheet from the cycle's data, in base units, marks
+    ''' the cycle generated and active and stores the data into the block. A step whose end cannot be
+    ''' written is reported through the host's messages, marks the cycle's errors and nothing is
+    ''' written.
     ''' </summary>
     Public Function Generate(ByVal CycleNum As Integer, ByVal DataStore As Object, ByVal Vars As Object) As Boolean
         Dim oApp As Object = DataStore.Application
@@ -409,8 +410,8 @@ Friend Class CycleData
         oCycle.TaskControls.TaskName = sTask
         oCycle.TaskControls.Generated = True
         oCycle.TaskControls.Activated = True
-        DataStore.Cycle_Data(CycleNum).Generated.Value = True
-        DataStore.Cycle_Data(CycleNum).ActiveCycle.Value = True
+        ' The block keeps the data that the task was written from.
+        StoreData(DataStore)
         Generate = True
     End Function
 

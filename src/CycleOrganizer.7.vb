@@ -153,7 +153,7 @@ Partial Public Class CycleOrganizer
             Else
                 COData.Cycles(COData.Cycles(CurrentCycle()).CycleControls.NextCycle).CycleControls.IsStartingCycle = True
             End If
-            stbMain.Items(1).Text = "Regenerating Cycle " & CStr(COData.Cycles(CurrentCycle()).CycleControls.NextCycle) & _
+            stbMain.Items(0).Text = "Regenerating Cycle " & CStr(COData.Cycles(CurrentCycle()).CycleControls.NextCycle) & _
                 " Task"
             tmrProgress.Enabled = True
             ' DoEvents lets the status bar repaint before Generate blocks the UI thread.
