@@ -204,14 +204,7 @@ Public Class EditingTests
             With oSession.Organizer
                 .MIManipulated.PerformClick()
                 Assert.True(.fraStep1.Visible)
-                Dialogs.Answer(Sub(f)
-                                   Dim oList As SELROLOR.frmList = f
-                                   Assert.DoesNotContain("B1.P", oList.lstMain.Items.Cast(Of String))
-                                   oList.lstMain.SelectedItems.Add("B1.P_feed")
-                                   oList.lstMain.SelectedItems.Add("B1.Tw")
-                                   oList.cmdOK.PerformClick()
-                               End Sub)
-                .MIAddVariables.PerformClick()
+                Assert.DoesNotContain("B1.P", User.AddVariables(.MIAddVariables, "B1.P_feed", "B1.Tw"))
                 Dim oManip As SELROLOR.ManipVars = oSession.Data.Cycles(1).Steps(1).Manipulated
                 Assert.Equal(2, oManip.Count)
                 Assert.Equal("B1.P_feed", .grdManip.Rows(1).Cells(0).Value)
@@ -248,12 +241,7 @@ Public Class EditingTests
             With oSession.Organizer
                 User.Enter(.txtStepTime, "60")
                 .MIManipulated.PerformClick()
-                Dialogs.Answer(Sub(f)
-                                   Dim oList As SELROLOR.frmList = f
-                                   oList.lstMain.SelectedItem = "B1.T_feed"
-                                   oList.cmdOK.PerformClick()
-                               End Sub)
-                .MIAddVariables.PerformClick()
+                User.AddVariables(.MIAddVariables, "B1.T_feed")
                 Dim oVar As SELROLOR.ManipVar = oSession.Data.Cycles(1).Steps(1).Manipulated(1)
                 Assert.Equal("C", oVar.Units)
 

@@ -13,15 +13,6 @@ Public Class EventTests
         End Using
     End Function
 
-    Private Shared Sub AddVariable(ByVal Organizer As SELROLOR.CycleOrganizer, ByVal VarPath As String, ByVal Menu As ToolStripItem)
-        Dialogs.Answer(Sub(f)
-                           Dim oList As SELROLOR.frmList = f
-                           oList.lstMain.SelectedItem = VarPath
-                           oList.cmdOK.PerformClick()
-                       End Sub)
-        Menu.PerformClick()
-    End Sub
-
     <Fact>
     Public Sub StepTabMenuItemsDoWhatTheirTagsSay()
         Using oSession As New Session("Sample.flowsheet")
@@ -52,8 +43,8 @@ Public Class EventTests
         Using oSession As New Session("Sample.flowsheet")
             With oSession.Organizer
                 .MIManipulated.PerformClick()
-                AddVariable(oSession.Organizer, "B1.P_feed", .mnuAddVar)
-                AddVariable(oSession.Organizer, "B2.P_feed", .mnuAddVar)
+                User.AddVariables(.mnuAddVar, "B1.P_feed")
+                User.AddVariables(.mnuAddVar, "B2.P_feed")
                 User.ClickCell(.grdManip, 1, 0, Button:=2)
                 Assert.True(.ContextMani.Visible)
                 Assert.False(.mnuPasteVar.Visible)
@@ -189,7 +180,7 @@ Public Class EventTests
                 Assert.True(.ContextPrintI.Visible)
                 .mnuInteractionsPrint.PerformClick()
                 .MIManipulated.PerformClick()
-                AddVariable(oSession.Organizer, "B1.P_feed", .MIAddVariables)
+                User.AddVariables(.MIAddVariables, "B1.P_feed")
                 .mnuPrintVar.PerformClick()
                 Assert.Equal(iJobs + 3, PrintJobs())
 

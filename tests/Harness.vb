@@ -164,12 +164,23 @@ Friend Module User
         Pump()
     End Sub
 
-    ''' <summary>Runs Action with every dialog it opens answered in turn.</summary>
-    Public Sub WithAnswers(ByVal Action As Action, ParamArray Answers() As Object)
-        Dialogs.Answer(Answers)
-        Action()
-        Pump()
-    End Sub
+    ''' <summary>
+    ''' Clicks the menu item that opens the variable list, picks Paths there and returns what the
+    ''' list offered.
+    ''' </summary>
+    Public Function AddVariables(ByVal Menu As ToolStripItem, ParamArray Paths() As String) As List(Of String)
+        Dim oOffered As List(Of String) = Nothing
+        Dialogs.Answer(Sub(f)
+                           Dim oList As SELROLOR.frmList = f
+                           oOffered = oList.lstMain.Items.Cast(Of String).ToList()
+                           For Each sPath As String In Paths
+                               oList.lstMain.SelectedItems.Add(sPath)
+                           Next
+                           oList.cmdOK.PerformClick()
+                       End Sub)
+        Menu.PerformClick()
+        Return oOffered
+    End Function
 
 End Module
 

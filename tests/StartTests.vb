@@ -70,15 +70,8 @@ Public Class StartTests
             Assert.Equal(oStructures.Single().GetPath, oSession.Flowsheet.Global.GlobalStrucName.Value)
 
             ' The spec variables are offered once each, by array.
-            Dim oOffered As List(Of String) = Nothing
-            Dialogs.Answer(Sub(f)
-                               Dim oList As SELROLOR.frmList = f
-                               oOffered = oList.lstMain.Items.Cast(Of String).ToList()
-                               oList.lstMain.SelectedItem = "B1.P_spec"
-                               oList.cmdOK.PerformClick()
-                           End Sub)
-            oSession.Organizer.tbrMain_Step.DropDownItems("MIManipulated").PerformClick()
-            oSession.Organizer.MIAddVariables.PerformClick()
+            oSession.Organizer.MIManipulated.PerformClick()
+            Dim oOffered As List(Of String) = User.AddVariables(oSession.Organizer.MIAddVariables, "B1.P_spec")
             Assert.Equal({"B1.P_spec", "B1.y_spec(1)", "B2.P_spec", "B2.y_spec(1)"}, oOffered.OrderBy(Function(s) s))
             Dim oManip As SELROLOR.ManipVar = oSession.Data.Cycles(1).Steps(1).Manipulated("B1.P_spec")
             Assert.Equal(CDbl(oSession.Flowsheet.Resolve("B1.P_spec(1)").Value("CurrentUnits")), oManip.Value)

@@ -148,12 +148,7 @@ Public Class TaskTests
                 Assert.False(.optStepControl_1.Enabled)
                 User.Enter(.txtStepTime, "40")
                 .MIManipulated.PerformClick()
-                Dialogs.Answer(Sub(f)
-                                   Dim oList As SELROLOR.frmList = f
-                                   oList.lstMain.SelectedItem = "B1.P_spec"
-                                   oList.cmdOK.PerformClick()
-                               End Sub)
-                .MIAddVariables.PerformClick()
+                User.AddVariables(.MIAddVariables, "B1.P_spec")
                 User.TypeCell(.grdManip, 1, 1, "4")
                 Assert.Equal(4, CDbl(oSession.Flowsheet.Resolve("B1.P_spec(1)").Value))
                 Assert.Equal(40, CDbl(oInfo.StepTime(1).Value))
