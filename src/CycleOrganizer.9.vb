@@ -172,9 +172,6 @@ Partial Public Class CycleOrganizer
                                 'we are giving a valid ramptime value
                                 If oVariable.RampControls.RampTime.Value <> CDbl(sNewCellValue) Then
                                     oVariable.RampControls.RampTime.Value = CDbl(sNewCellValue)
-                                    bGridInitialise = True
-                                    cellChange.Value = cellChange.OriginalValue
-                                    bGridInitialise = False
                                     CycleDirty(iCycle, False)
                                 End If
                             Else

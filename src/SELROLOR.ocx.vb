@@ -31,7 +31,7 @@ Partial Public Class CycleOrganizer
                 fraStep1.Visible = True
                 fraStep2.Visible = False
                 fraCycle1.Visible = False
-                MIDeleteStep.Enabled = COData.Cycles(CurrentCycle()).Steps(CurrentStep).Manipulated.Count > 0
+                MIDeleteVariables.Enabled = COData.Cycles(CurrentCycle()).Steps(CurrentStep).Manipulated.Count > 0
 
             Case "Interactions"
                 If tbsSteps.Visible = True Then tbsSteps.Visible = False

@@ -204,6 +204,8 @@ Public Class EditingTests
             With oSession.Organizer
                 .MIManipulated.PerformClick()
                 Assert.True(.fraStep1.Visible)
+                Assert.False(.MIDeleteVariables.Enabled)
+                Assert.True(.MIDeleteStep.Enabled)
                 Assert.DoesNotContain("B1.P", User.AddVariables(.MIAddVariables, "B1.P_feed", "B1.Tw"))
                 Dim oManip As SELROLOR.ManipVars = oSession.Data.Cycles(1).Steps(1).Manipulated
                 Assert.Equal(2, oManip.Count)

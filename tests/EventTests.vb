@@ -137,6 +137,19 @@ Public Class EventTests
                 Assert.Equal(45, oSteps(2).StepControls.StepTime.Value)
                 Assert.Equal("2", .grdInteraction.Rows(1).Cells(1).Value)
 
+                ' A ramp in the timed step takes the partner's time and may be shortened.
+                .tbsSteps.SelectedIndex = 1
+                .MIManipulated.PerformClick()
+                User.AddVariables(.MIAddVariables, "B1.P_feed")
+                Dialogs.Answer("OK")
+                User.PickCell(.grdManip, 1, 4, "Linear")
+                Assert.True(Dialogs.Shown("involved in an interaction"))
+                Assert.Equal(45, oSteps(2).Manipulated(1).RampControls.RampTime.Value)
+                User.TypeCell(.grdManip, 1, 6, "30")
+                Assert.Equal(30, oSteps(2).Manipulated(1).RampControls.RampTime.Value)
+                Assert.Equal("30", .grdManip.Rows(1).Cells(6).Value)
+                .MIInteractions.PerformClick()
+
                 User.ClickCell(.grdInteraction, 1, 1, Twice:=True)
                 Assert.True(.grdInteraction.Rows(1).Cells(1).IsInEditMode)
                 .grdInteraction.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
