@@ -2,9 +2,7 @@
 ''' The 1-based steps of a cycle.
 ''' </summary>
 Friend Class Steps
-    Implements System.Collections.IEnumerable
-
-    Private mCol As Collection
+    Inherits ItemCollection(Of StepInfo)
 
     ''' <summary>
     ''' Index 0 (or past the end) appends; index n inserts the new step as step n.
@@ -53,42 +51,14 @@ Friend Class Steps
         Target.Others.TakeSnapshot = Source.Others.TakeSnapshot
     End Sub
 
-    Public Sub ClearAll()
-        mCol = New Collection
-    End Sub
-
-    Default Public ReadOnly Property Item(ByVal vntIndexKey As Object) As StepInfo
-        Get
-            Item = mCol.Item(vntIndexKey)
-        End Get
-    End Property
-    Public ReadOnly Property Count() As Integer
-        Get
-            Count = mCol.Count
-        End Get
-    End Property
-    Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-        GetEnumerator = mCol.GetEnumerator
-    End Function
-    Public Sub Remove(ByVal vntIndexKey As Object)
-        mCol.Remove(vntIndexKey)
-    End Sub
-    Private Sub Class_Initialize_Renamed()
-        mCol = New Collection
-    End Sub
-    Public Sub New()
-        MyBase.New()
-        Class_Initialize_Renamed()
-    End Sub
 End Class
 
 ''' <summary>
-''' The manipulated variables of a step, 1-based and keyed by variable path.
+''' The manipulated variables of a step, 1-based and keyed by variable path: Item takes a position
+''' or a path.
 ''' </summary>
 Friend Class ManipVars
-    Implements System.Collections.IEnumerable
-
-    Private mCol As Collection
+    Inherits ItemCollection(Of ManipVar)
 
     Public Function Add(ByVal VarPath As String, ByVal Value As Double, ByVal Units As String, ByVal Spec As String) As ManipVar
         Dim NewVar As New ManipVar With {.VarPath = VarPath, .Value = Value, .Units = Units, .Spec = Spec}
@@ -111,34 +81,6 @@ Friend Class ManipVars
         Exists = mCol.Contains(VarPath)
     End Function
 
-    Public Sub ClearAll()
-        mCol = New Collection
-    End Sub
-
-    ''' <summary>vntIndexKey is a 1-based position or a variable path.</summary>
-    Default Public ReadOnly Property Item(ByVal vntIndexKey As Object) As ManipVar
-        Get
-            Item = mCol.Item(vntIndexKey)
-        End Get
-    End Property
-    Public ReadOnly Property Count() As Integer
-        Get
-            Count = mCol.Count
-        End Get
-    End Property
-    Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-        GetEnumerator = mCol.GetEnumerator
-    End Function
-    Public Sub Remove(ByVal vntIndexKey As Object)
-        mCol.Remove(vntIndexKey)
-    End Sub
-    Private Sub Class_Initialize_Renamed()
-        mCol = New Collection
-    End Sub
-    Public Sub New()
-        MyBase.New()
-        Class_Initialize_Renamed()
-    End Sub
 End Class
 
 ''' <summary>
@@ -146,9 +88,7 @@ End Class
 ''' interaction block; in a step each item also holds that step's partner step (0 when none).
 ''' </summary>
 Friend Class Interactions
-    Implements System.Collections.IEnumerable
-
-    Private mCol As Collection
+    Inherits ItemCollection(Of Interaction_Renamed)
 
     Public Function Add(ByVal BlockPath As String, ByVal InteractingStep As Integer) As Interaction_Renamed
         Dim NewIntr As New Interaction_Renamed With {.BlockPath = BlockPath, .InteractingStep = InteractingStep}
@@ -174,11 +114,21 @@ Friend Class Interactions
         PresentP = False
     End Function
 
+End Class
+
+''' <summary>
+''' Items kept 1-based in a Collection, as Cycles keeps its cycles; Item takes a position or a key.
+''' </summary>
+Friend MustInherit Class ItemCollection(Of T)
+    Implements System.Collections.IEnumerable
+
+    Protected mCol As Collection
+
     Public Sub ClearAll()
         mCol = New Collection
     End Sub
 
-    Default Public ReadOnly Property Item(ByVal vntIndexKey As Object) As Interaction_Renamed
+    Default Public ReadOnly Property Item(ByVal vntIndexKey As Object) As T
         Get
             Item = mCol.Item(vntIndexKey)
         End Get
@@ -191,6 +141,9 @@ Friend Class Interactions
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
         GetEnumerator = mCol.GetEnumerator
     End Function
+    Public Sub Remove(ByVal vntIndexKey As Object)
+        mCol.Remove(vntIndexKey)
+    End Sub
     Private Sub Class_Initialize_Renamed()
         mCol = New Collection
     End Sub
