@@ -44,6 +44,7 @@ Friend Class CycleData
         Dim oCycle As CycleInfo
         Dim oStep As StepInfo
         Dim oManip As ManipVar
+        Dim oStoredCycle As Object, oStoredStep As Object
         Dim lCycle As Integer, lStep As Integer, lIndex As Integer, X As Integer
         Dim lPartner As Integer
 
@@ -56,67 +57,65 @@ Friend Class CycleData
         LoadData = 0
         For lCycle = 1 To CInt(DataStore.NumDefCycles.Value)
             oCycle = Cycles.Add()
-            With DataStore.Cycle_Data(lCycle)
-                oCycle.Description = Stored(.Description, oCycle.Description)
-                With oCycle.CycleControls
-                    .MaxCycles = Stored(DataStore.Cycle_Data(lCycle).MaxCycles, .MaxCycles)
-                    .RecordIni = Stored(DataStore.Cycle_Data(lCycle).RecordIni, .RecordIni)
-                    .RecordFreq = Stored(DataStore.Cycle_Data(lCycle).RecordFreq, .RecordFreq)
-                    .TakeSnapshot = Stored(DataStore.Cycle_Data(lCycle).TakeSnapshot, .TakeSnapshot)
-                    .ConvTest = Stored(DataStore.Cycle_Data(lCycle).ConvTest, .ConvTest)
-                    .ConvTol = Stored(DataStore.Cycle_Data(lCycle).ConvTol, .ConvTol)
-                    .ControlsReporting = Stored(DataStore.Cycle_Data(lCycle).ControlsReporting, .ControlsReporting)
-                    .NextCycle = Stored(DataStore.Cycle_Data(lCycle).NextCycle, .NextCycle)
-                    .LastCycle = Stored(DataStore.Cycle_Data(lCycle).LastCycle, .LastCycle)
-                    .IsStartingCycle = Stored(DataStore.Cycle_Data(lCycle).IsStartingCycle, .IsStartingCycle)
+            oStoredCycle = DataStore.Cycle_Data(lCycle)
+            oCycle.Description = Stored(oStoredCycle.Description, oCycle.Description)
+            With oCycle.CycleControls
+                .MaxCycles = Stored(oStoredCycle.MaxCycles, .MaxCycles)
+                .RecordIni = Stored(oStoredCycle.RecordIni, .RecordIni)
+                .RecordFreq = Stored(oStoredCycle.RecordFreq, .RecordFreq)
+                .TakeSnapshot = Stored(oStoredCycle.TakeSnapshot, .TakeSnapshot)
+                .ConvTest = Stored(oStoredCycle.ConvTest, .ConvTest)
+                .ConvTol = Stored(oStoredCycle.ConvTol, .ConvTol)
+                .ControlsReporting = Stored(oStoredCycle.ControlsReporting, .ControlsReporting)
+                .NextCycle = Stored(oStoredCycle.NextCycle, .NextCycle)
+                .LastCycle = Stored(oStoredCycle.LastCycle, .LastCycle)
+                .IsStartingCycle = Stored(oStoredCycle.IsStartingCycle, .IsStartingCycle)
+            End With
+            oCycle.TaskControls.Generated = Stored(oStoredCycle.Generated, False)
+            oCycle.TaskControls.Activated = Stored(oStoredCycle.ActiveCycle, False)
+            oCycle.TaskControls.TaskName = Stored(oStoredCycle.TaskName, "")
+            If oCycle.TaskControls.Activated And LoadData = 0 Then LoadData = lCycle
+
+            For lStep = 1 To Math.Max(1, CInt(Stored(oStoredCycle.NumSteps, 1)))
+                oStep = oCycle.Steps.Add(0)
+                oStoredStep = oStoredCycle.Step_Data(lStep)
+                oStep.Description = Stored(oStoredStep.Description, oStep.Description)
+                oStep.RefStep = Stored(oStoredStep.RefStep, 0)
+                With oStep.StepControls
+                    .Controlled = Stored(oStoredStep.Controlled, 0)
+                    LoadVarInfo(oStoredStep.StepTime, .StepTime)
+                    LoadVarInfo(oStoredStep.MonitoredVar, .MonitoredVar)
+                    .Comparator = Stored(oStoredStep.Comparator, .Comparator)
+                    .ComparedVar = Stored(oStoredStep.ComparedVar, .ComparedVar)
+                    .Expression = Stored(oStoredStep.Expression, .Expression)
+                    .DependentStep = Stored(oStoredStep.DependentStep, 0)
+                    .StepTimeNodes = Stored(oStoredStep.StepTimeNodes, .StepTimeNodes)
                 End With
-                oCycle.TaskControls.Generated = Stored(.Generated, False)
-                oCycle.TaskControls.Activated = Stored(.ActiveCycle, False)
-                oCycle.TaskControls.TaskName = Stored(.TaskName, "")
-                If oCycle.TaskControls.Activated And LoadData = 0 Then LoadData = lCycle
+                oStep.Others.ScriptName = Stored(oStoredStep.ScriptName, "")
+                oStep.Others.ExecuteScript = Stored(oStoredStep.ExecuteScript, False)
+                oStep.Others.TakeSnapshot = Stored(oStoredStep.TakeSnapshot, False)
 
-                For lStep = 1 To Math.Max(1, CInt(Stored(.NumSteps, 1)))
-                    oStep = oCycle.Steps.Add(0)
-                    With .Step_Data(lStep)
-                        oStep.Description = Stored(.Description, oStep.Description)
-                        oStep.RefStep = Stored(.RefStep, 0)
-                        With oStep.StepControls
-                            .Controlled = Stored(DataStore.Cycle_Data(lCycle).Step_Data(lStep).Controlled, 0)
-                            LoadVarInfo(DataStore.Cycle_Data(lCycle).Step_Data(lStep).StepTime, .StepTime)
-                            LoadVarInfo(DataStore.Cycle_Data(lCycle).Step_Data(lStep).MonitoredVar, .MonitoredVar)
-                            .Comparator = Stored(DataStore.Cycle_Data(lCycle).Step_Data(lStep).Comparator, .Comparator)
-                            .ComparedVar = Stored(DataStore.Cycle_Data(lCycle).Step_Data(lStep).ComparedVar, .ComparedVar)
-                            .Expression = Stored(DataStore.Cycle_Data(lCycle).Step_Data(lStep).Expression, .Expression)
-                            .DependentStep = Stored(DataStore.Cycle_Data(lCycle).Step_Data(lStep).DependentStep, 0)
-                            .StepTimeNodes = Stored(DataStore.Cycle_Data(lCycle).Step_Data(lStep).StepTimeNodes, .StepTimeNodes)
-                        End With
-                        oStep.Others.ScriptName = Stored(.ScriptName, "")
-                        oStep.Others.ExecuteScript = Stored(.ExecuteScript, False)
-                        oStep.Others.TakeSnapshot = Stored(.TakeSnapshot, False)
-
-                        For lIndex = 1 To CInt(Stored(.NumManip, 0))
-                            With .Manip(lIndex)
-                                oManip = oStep.Manipulated.Add(.VarPath.Value, .Amount.Value, .UOM.Value, .VarSpec.Value)
-                                oManip.BaseUOM = .BaseUOM.Value
-                                oManip.UOMMult = .UOMMult.Value
-                                oManip.UOMOffset = .UOMOffset.Value
-                                oManip.RampControls.RampType = .RampType.Value
-                                oManip.RampControls.TargetValue = .Target.Value
-                                LoadVarInfo(.RampTime, oManip.RampControls.RampTime)
-                            End With
-                        Next
-
-                        ' One entry per flowsheet interaction, in flowsheet order, whatever was stored.
-                        For X = 1 To Interactions.Count
-                            lPartner = 0
-                            For lIndex = 1 To CInt(Stored(.NumInteractions, 0))
-                                If .Interaction(lIndex).BlockPath.Value = Interactions(X).BlockPath Then lPartner = .Interaction(lIndex).InteractingStep.Value
-                            Next
-                            oStep.Interactions.Add(Interactions(X).BlockPath, lPartner)
-                        Next
+                For lIndex = 1 To CInt(Stored(oStoredStep.NumManip, 0))
+                    With oStoredStep.Manip(lIndex)
+                        oManip = oStep.Manipulated.Add(.VarPath.Value, .Amount.Value, .UOM.Value, .VarSpec.Value)
+                        oManip.BaseUOM = .BaseUOM.Value
+                        oManip.UOMMult = .UOMMult.Value
+                        oManip.UOMOffset = .UOMOffset.Value
+                        oManip.RampControls.RampType = .RampType.Value
+                        oManip.RampControls.TargetValue = .Target.Value
+                        LoadVarInfo(.RampTime, oManip.RampControls.RampTime)
                     End With
                 Next
-            End With
+
+                ' One entry per flowsheet interaction, in flowsheet order, whatever was stored.
+                For X = 1 To Interactions.Count
+                    lPartner = 0
+                    For lIndex = 1 To CInt(Stored(oStoredStep.NumInteractions, 0))
+                        If oStoredStep.Interaction(lIndex).BlockPath.Value = Interactions(X).BlockPath Then lPartner = oStoredStep.Interaction(lIndex).InteractingStep.Value
+                    Next
+                    oStep.Interactions.Add(Interactions(X).BlockPath, lPartner)
+                Next
+            Next
             CheckInteractions(lCycle)
         Next
 
@@ -443,32 +442,30 @@ Friend Class CycleData
     ''' </summary>
     Public Sub DeleteCycle(ByVal CycleNum As Integer, ByVal DataStore As Object, ByVal Vars As Object)
         Dim oFlow As Object = DataStore.Application.Simulation.Flowsheet
+        Dim oRegenerate As New List(Of CycleInfo)
         Dim lCycle As Integer
-        Dim bRegenerate(Cycles.Count) As Boolean
 
+        ' The tasks of this and the later cycles go; the later ones come back under their new numbers.
         For lCycle = CycleNum To Cycles.Count
-            If Cycles(lCycle).TaskControls.Generated Then DeleteTask(oFlow, "Cycle" & lCycle)
-            bRegenerate(lCycle) = Cycles(lCycle).TaskControls.Generated
+            If Cycles(lCycle).TaskControls.Generated Then
+                DeleteTask(oFlow, "Cycle" & lCycle)
+                If lCycle > CycleNum Then oRegenerate.Add(Cycles(lCycle))
+            End If
         Next
         Cycles.Remove(CycleNum)
 
-        For lCycle = 1 To Cycles.Count
-            With Cycles(lCycle).CycleControls
-                If .NextCycle >= CycleNum Then
-                    bRegenerate(lCycle) = bRegenerate(lCycle) Or (lCycle < CycleNum And Cycles(lCycle).TaskControls.Generated)
-                    .NextCycle = If(.NextCycle = CycleNum, 0, .NextCycle - 1)
-                End If
-                If .LastCycle >= CycleNum Then
-                    bRegenerate(lCycle) = bRegenerate(lCycle) Or (lCycle < CycleNum And Cycles(lCycle).TaskControls.Generated)
-                    .LastCycle = If(.LastCycle = CycleNum, 0, .LastCycle - 1)
-                End If
+        ' Links to the deleted cycle are cut and links past it follow their cycles down.
+        For Each oCycle As CycleInfo In Cycles
+            With oCycle.CycleControls
+                If (.NextCycle >= CycleNum Or .LastCycle >= CycleNum) And oCycle.TaskControls.Generated And Not oRegenerate.Contains(oCycle) Then oRegenerate.Add(oCycle)
+                If .NextCycle >= CycleNum Then .NextCycle = If(.NextCycle = CycleNum, 0, .NextCycle - 1)
+                If .LastCycle >= CycleNum Then .LastCycle = If(.LastCycle = CycleNum, 0, .LastCycle - 1)
             End With
         Next
 
         For lCycle = 1 To Cycles.Count
-            If bRegenerate(If(lCycle < CycleNum, lCycle, lCycle + 1)) Then
+            If oRegenerate.Contains(Cycles(lCycle)) Then
                 Dim bActive As Boolean = Cycles(lCycle).TaskControls.Activated
-                If lCycle < CycleNum Then DeleteTask(oFlow, "Cycle" & lCycle)
                 Cycles(lCycle).TaskControls.Generated = False
                 If Generate(lCycle, DataStore, Vars) Then
                     Cycles(lCycle).TaskControls.Activated = bActive
