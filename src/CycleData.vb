@@ -301,15 +301,16 @@ Friend Class CycleData
 
     ''' <summary>The step whose time ends StepNum: through RefStep or DependentStep, else itself.</summary>
     Private Function GoverningStep(ByVal CycleNum As Integer, ByVal StepNum As Integer) As Integer
+        Dim lRoot As Integer
         GoverningStep = StepNum
         With Cycles(CycleNum).Steps
             Do
                 If .Item(GoverningStep).RefStep <> 0 Then
                     GoverningStep = .Item(GoverningStep).RefStep
-                ElseIf RootStepDependency(CycleNum, GoverningStep) <> GoverningStep Then
-                    GoverningStep = RootStepDependency(CycleNum, GoverningStep)
                 Else
-                    Exit Do
+                    lRoot = RootStepDependency(CycleNum, GoverningStep)
+                    If lRoot = GoverningStep Then Exit Do
+                    GoverningStep = lRoot
                 End If
             Loop
         End With
@@ -330,7 +331,7 @@ Friend Class CycleData
         Dim sTask As String = "Cycle" & CycleNum
         Dim sBlock As String = DataStore.GetPath
         Dim sText As New System.Text.StringBuilder
-        Dim lStep As Integer
+        Dim lStep As Integer, lGoverning As Integer
         Dim sPath As String
 
         oCycle.bErrors = False
@@ -350,7 +351,7 @@ Friend Class CycleData
                 sText.AppendLine("    // Step " & lStep & ": " & .Description)
                 For Each oManip As ManipVar In .Manipulated
                     sPath = oManip.VarPath
-                    If IsCSS Then sPath = Replace(Vars(sPath), "*", If(CBool(oFlow.Global.CSSModelSwitchOn.Value), CStr(lStep), "1"))
+                    If IsCSS Then sPath = SpecPath(oFlow, Vars, sPath, lStep)
                     Select Case oManip.RampControls.RampType
                         Case 0
                             sText.AppendLine("    " & sPath & " : " & Num(oManip.Value * oManip.UOMMult + oManip.UOMOffset) & ";")
@@ -361,10 +362,11 @@ Friend Class CycleData
                 Next
 
                 If .RefStep <> 0 Or .StepControls.Controlled = Controlled.CondControl Then
-                    If GoverningStep(CycleNum, lStep) = lStep Then
+                    lGoverning = GoverningStep(CycleNum, lStep)
+                    If lGoverning = lStep Then
                         StepError(oApp, oCycle, CycleNum, lStep, "depends on no other step")
                     Else
-                        sText.AppendLine("    WAIT " & sBlock & ".Step_Time(" & GoverningStep(CycleNum, lStep) & ");")
+                        sText.AppendLine("    WAIT " & sBlock & ".Step_Time(" & lGoverning & ");")
                     End If
                 Else
                     With .StepControls
@@ -477,11 +479,10 @@ Friend Class CycleData
 
     ''' <summary>
     ''' Writes the cycle's step times, time nodes and specified values into the CSS_Info structure
-    ''' and the "*_spec(...)" variables; "*" is the step number when the model switch is on, else 1.
+    ''' and the "*_spec(...)" variables.
     ''' </summary>
     Public Sub CommitCSS(ByVal CycleNum As Integer, ByVal oCSSInfo As Object, ByVal DataStore As Object, ByVal CSSVars As Object)
         Dim oFlow As Object = DataStore.Application.Simulation.Flowsheet
-        Dim bSwitchOn As Boolean = oFlow.Global.CSSModelSwitchOn.Value
         Dim lStep As Integer
         With Cycles(CycleNum)
             oCSSInfo.NumSteps.Value = .Steps.Count
@@ -489,11 +490,19 @@ Friend Class CycleData
                 oCSSInfo.StepTime(lStep).Value = .Steps(lStep).StepControls.StepTime.BaseValue
                 oCSSInfo.TimeNodes(lStep).Value = .Steps(lStep).StepControls.StepTimeNodes
                 For Each oManip As ManipVar In .Steps(lStep).Manipulated
-                    oFlow.Resolve(Replace(CSSVars(oManip.VarPath), "*", If(bSwitchOn, CStr(lStep), "1"))).Value(oManip.Units) = oManip.Value
+                    oFlow.Resolve(SpecPath(oFlow, CSSVars, oManip.VarPath, lStep)).Value(oManip.Units) = oManip.Value
                 Next
             Next
         End With
     End Sub
+
+    ''' <summary>
+    ''' The "*_spec(...)" variable that stands for VarPath in step StepNum: "*" is the step number
+    ''' when the model switch is on, else 1.
+    ''' </summary>
+    Private Function SpecPath(ByVal oFlow As Object, ByVal CSSVars As Object, ByVal VarPath As String, ByVal StepNum As Integer) As String
+        SpecPath = Replace(CSSVars(VarPath), "*", If(CBool(oFlow.Global.CSSModelSwitchOn.Value), CStr(StepNum), "1"))
+    End Function
 #End Region
 
 End Class

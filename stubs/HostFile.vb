@@ -79,23 +79,9 @@ Namespace Host
             For Each u As Unit In fs.UnitList
                 w.Add(Line("unit", u.TypeName, u.Name, Num(u.Multiplier), Num(u.Offset)))
             Next
-            For Each b As Block In fs.BlockList
-                w.Add("")
-                w.Add(Line("block", b.Path, b.TypeName))
-                WriteMembers(b, w)
-            Next
-            For Each b As Block In fs.StreamList
-                w.Add("")
-                w.Add(Line("stream", b.Path, b.TypeName))
-                WriteMembers(b, w)
-            Next
-            For Each c As StructureContainer In fs.Containers
-                For Each b As Block In c.Structures
-                    w.Add("")
-                    w.Add(Line("structure", b.Path, b.TypeName))
-                    WriteMembers(b, w)
-                Next
-            Next
+            WriteBlocks("block", fs.BlockList, w)
+            WriteBlocks("stream", fs.StreamList, w)
+            WriteBlocks("structure", fs.Containers.SelectMany(Function(c) c.Structures), w)
             w.Add("")
             WriteMembers(fs.GlobalBlock, w)
             w.Add("")
@@ -108,6 +94,14 @@ Namespace Host
                 WriteText(t.Text, w)
             Next
             File.WriteAllLines(FilePath, w)
+        End Sub
+
+        Private Shared Sub WriteBlocks(kind As String, blocks As IEnumerable(Of Block), w As List(Of String))
+            For Each b As Block In blocks
+                w.Add("")
+                w.Add(Line(kind, b.Path, b.TypeName))
+                WriteMembers(b, w)
+            Next
         End Sub
 
         Private Shared Sub WriteMembers(b As Block, w As List(Of String))

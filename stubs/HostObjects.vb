@@ -190,11 +190,16 @@ Namespace Host
 
         ''' <summary>The unit names of the variable's type, base unit first.</summary>
         Public Function ValidValues(Optional what As String = "Units") As String()
-            Return Fs.UnitList.FindAll(Function(u) u.TypeName = m_TypeName).ConvertAll(Function(u) u.Name).ToArray()
+            Return UnitTable().ConvertAll(Function(u) u.Name).ToArray()
+        End Function
+
+        ''' <summary>The units of the variable's type, base unit first.</summary>
+        Private Function UnitTable() As List(Of Unit)
+            Return Fs.UnitList.FindAll(Function(u) u.TypeName = m_TypeName)
         End Function
 
         Private Function FindUnit(units As String) As Unit
-            Dim table As List(Of Unit) = Fs.UnitList.FindAll(Function(u) u.TypeName = m_TypeName)
+            Dim table As List(Of Unit) = UnitTable()
             If table.Count = 0 Then Throw New InvalidOperationException("No unit table for type " & m_TypeName & " of " & Path)
             If String.IsNullOrEmpty(units) OrElse units = "BaseUnits" Then Return table(0)
             If units = "CurrentUnits" Then units = CurrentUnits

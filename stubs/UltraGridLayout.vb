@@ -153,21 +153,11 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class ColumnEnumerator
-        Private ReadOnly items As IEnumerator(Of UltraGridColumn)
+        Inherits ItemEnumerator(Of UltraGridColumn)
 
         Friend Sub New(ByVal columns As IEnumerable(Of UltraGridColumn))
-            items = columns.GetEnumerator()
+            MyBase.New(columns)
         End Sub
-
-        Public Function MoveNext() As Boolean
-            Return items.MoveNext()
-        End Function
-
-        Public ReadOnly Property Current As UltraGridColumn
-            Get
-                Return items.Current
-            End Get
-        End Property
     End Class
 
     Public Class ColumnsCollection

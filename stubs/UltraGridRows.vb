@@ -63,22 +63,31 @@ Namespace Infragistics.Win.UltraWinGrid
         Disabled
     End Enum
 
-    Public Class RowEnumerator
-        Private ReadOnly items As IEnumerator(Of UltraGridRow)
+    ' The caller walks rows and columns by hand, with MoveNext and Current.
+    Public Class ItemEnumerator(Of T)
+        Private ReadOnly items As IEnumerator(Of T)
 
-        Friend Sub New(ByVal rows As IEnumerable(Of UltraGridRow))
-            items = rows.GetEnumerator()
+        Friend Sub New(ByVal list As IEnumerable(Of T))
+            items = list.GetEnumerator()
         End Sub
 
         Public Function MoveNext() As Boolean
             Return items.MoveNext()
         End Function
 
-        Public ReadOnly Property Current As UltraGridRow
+        Public ReadOnly Property Current As T
             Get
                 Return items.Current
             End Get
         End Property
+    End Class
+
+    Public Class RowEnumerator
+        Inherits ItemEnumerator(Of UltraGridRow)
+
+        Friend Sub New(ByVal rows As IEnumerable(Of UltraGridRow))
+            MyBase.New(rows)
+        End Sub
     End Class
 
     Public Class RowsCollection

@@ -100,10 +100,12 @@ Friend Module User
 
     Public Sub Raise(ByVal Target As Object, ByVal Name As String, ByVal Args As EventArgs)
         Dim oType As Type = Target.GetType()
-        Do Until oType.GetMethod("On" & Name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly) IsNot Nothing
+        Dim oMethod As MethodInfo = Nothing
+        Do While oMethod Is Nothing
+            oMethod = oType.GetMethod("On" & Name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
             oType = oType.BaseType
         Loop
-        oType.GetMethod("On" & Name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly).Invoke(Target, {Args})
+        oMethod.Invoke(Target, {Args})
         Pump()
     End Sub
 
