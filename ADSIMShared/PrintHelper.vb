@@ -6,12 +6,14 @@ Imports System.Drawing.Printing
 Public Class PrintHelper
 
     ''' <summary>
-    ''' Draws the window into a bitmap and sends it to the default printer, scaled to the page.
+    ''' Copies the window from the screen into a bitmap and sends it to the default printer, scaled to the page.
     ''' </summary>
     Public Shared Sub PrintWindow(ByVal hWnd As Integer)
         Dim oWindow As Control = Control.FromHandle(New IntPtr(hWnd))
         Using oPicture As New Bitmap(oWindow.Width, oWindow.Height), oDocument As New PrintDocument
-            oWindow.DrawToBitmap(oPicture, New Rectangle(0, 0, oWindow.Width, oWindow.Height))
+            Using oGraphics As Graphics = Graphics.FromImage(oPicture)
+                oGraphics.CopyFromScreen(oWindow.PointToScreen(Point.Empty), Point.Empty, oPicture.Size)
+            End Using
             AddHandler oDocument.PrintPage,
                 Sub(sender As Object, e As PrintPageEventArgs)
                     Dim dScale As Double = Math.Min(1, Math.Min(e.MarginBounds.Width / oPicture.Width, e.MarginBounds.Height / oPicture.Height))

@@ -3,14 +3,51 @@ Option Strict Off
 ''' <summary>Menus, boxes and grids whose events the control handles.</summary>
 Public Class EventTests
 
-    ''' <summary>The number of jobs the printing system has seen.</summary>
-    Private Shared Function PrintJobs() As Integer
-        Dim oStart As New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+    ''' <summary>The number of jobs the printing system has seen, or of those Which (e.g. not-completed).</summary>
+    Private Shared Function PrintJobs(Optional ByVal Which As String = "all") As Integer
+        Dim oStart As New ProcessStartInfo("lpstat", "-W " & Which & " -o") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using oProcess As Process = Process.Start(oStart)
             Dim sJobs As String = oProcess.StandardOutput.ReadToEnd()
             oProcess.WaitForExit()
             Return sJobs.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
         End Using
+    End Function
+
+    Private Shared ReadOnly PdfFolder As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+
+    ''' <summary>The files the PDF printer has written.</summary>
+    Private Shared Function PdfFiles() As String()
+        Return If(IO.Directory.Exists(PdfFolder), IO.Directory.GetFiles(PdfFolder, "*.pdf"), New String() {})
+    End Function
+
+    ''' <summary>
+    ''' The page of the first PDF that is not one of Before, once every job is done, as ghostscript
+    ''' draws it at 100 dots an inch: a pixel of the printed window then stands at its own place past
+    ''' the one-inch margins.
+    ''' </summary>
+    Private Shared Function PrintedPage(ByVal Before As String()) As Drawing.Bitmap
+        Dim sPicture As String = IO.Path.GetTempFileName()
+        For i As Integer = 1 To 150
+            For Each sPdf As String In If(PrintJobs("not-completed") = 0, PdfFiles().Except(Before), {})
+                Dim oStart As New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -dSAFER -sDEVICE=png16m -r100 -sOutputFile=""" & sPicture & """ """ & sPdf & """") With {.UseShellExecute = False}
+                Using oProcess As Process = Process.Start(oStart)
+                    oProcess.WaitForExit()
+                    If oProcess.ExitCode = 0 Then Return New Drawing.Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(sPicture)))
+                End Using
+            Next
+            Threading.Thread.Sleep(200)
+        Next
+        Throw New TimeoutException("No PDF was written in " & PdfFolder)
+    End Function
+
+    ''' <summary>The dark pixels of the page where Part of the organizer is shown.</summary>
+    Private Shared Function DarkPixels(ByVal Page As Drawing.Bitmap, ByVal Organizer As Control, ByVal Part As Control) As Integer
+        Dim oPlace As Drawing.Rectangle = Organizer.RectangleToClient(Part.RectangleToScreen(Part.ClientRectangle))
+        For x As Integer = oPlace.Left To oPlace.Right - 1
+            For y As Integer = oPlace.Top To oPlace.Bottom - 1
+                If Page.GetPixel(100 + x, 100 + y).GetBrightness() < 0.3 Then DarkPixels += 1
+            Next
+        Next
     End Function
 
     <Fact>
@@ -122,6 +159,29 @@ Public Class EventTests
     End Sub
 
     <Fact>
+    Public Sub TypedMonitoredAndComparedVariablesStayOnTheirSteps()
+        Using oSession As New Session("Sample.flowsheet")
+            With oSession.Organizer
+                Dim oSteps As SELROLOR.Steps = oSession.Data.Cycles(1).Steps
+                User.Click(.optStepControl_1)
+                User.Enter(.cboStepMonVar, "B2.T")
+                Assert.Equal("B2.T", oSteps(1).StepControls.MonitoredVar.VarPath)
+                Dialogs.Answer("After", "No")
+                .MIAddStep.PerformClick()
+                Assert.Equal("B2.T", oSteps(1).StepControls.MonitoredVar.VarPath)
+
+                User.Click(.optStepControl_2)
+                User.Enter(.cboStepCompVar, "B1.P_feed")
+                Assert.Equal("B1.P_feed", oSteps(2).StepControls.ComparedVar)
+                .tbsSteps.SelectedIndex = 0
+                User.Pump()
+                Assert.Equal("B2.T", .cboStepMonVar.Text)
+                Assert.Equal("B1.P_feed", oSteps(2).StepControls.ComparedVar)
+            End With
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub InteractionsGridPicksPartnersEditsAndLinksTheTimedStep()
         Using oSession As New Session("Sample.flowsheet")
             With oSession.Organizer
@@ -183,18 +243,23 @@ Public Class EventTests
     End Sub
 
     <Fact>
-    Public Sub PrintReachesThePrintingSystemAndHelpReachesTheHost()
+    Public Sub PrintSendsTheViewToThePrintingSystemAndHelpReachesTheHost()
         Using oSession As New Session("Sample.flowsheet")
             With oSession.Organizer
                 Dim iJobs As Integer = PrintJobs()
+                Dim sPdfs As String() = PdfFiles()
+                .MIManipulated.PerformClick()
+                User.AddVariables(.MIAddVariables, "B1.P_feed")
                 .tbrMain_Print.PerformClick()
+                Dim oPage As Drawing.Bitmap = PrintedPage(sPdfs)
+                For Each oPart As Control In {.tbrMain, .tbsCycles, .txtCycleName, .grdManip}
+                    Assert.True(DarkPixels(oPage, oSession.Organizer, oPart) > 20, oPart.Name & " is not on the printed page")
+                Next
+                .mnuPrintVar.PerformClick()
                 .MIInteractions.PerformClick()
                 User.ClickCell(.grdInteraction, 1, 1, Button:=2)
                 Assert.True(.ContextPrintI.Visible)
                 .mnuInteractionsPrint.PerformClick()
-                .MIManipulated.PerformClick()
-                User.AddVariables(.MIAddVariables, "B1.P_feed")
-                .mnuPrintVar.PerformClick()
                 Assert.Equal(iJobs + 3, PrintJobs())
 
                 .tbrMain_Help.PerformClick()
