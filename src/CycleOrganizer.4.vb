@@ -34,6 +34,7 @@ Partial Public Class CycleOrganizer
         If oSim.State.ToString <> "Paused" And oSim.State.ToString <> "Ready" Then
 
             lblNoOpen.Visible = True
+            lblNoOpen.BringToFront()
             tbsCycles.Visible = False
             ' Disable Toolbar
             tbrMain_Cycle.Enabled = False

@@ -42,7 +42,10 @@ Public Class StartTests
     <Fact>
     Public Sub RunningSimulationDoesNotOpen()
         Using oSession As New Session("Sample.flowsheet", Function(s) s.Replace("state" & vbTab & "Ready", "state" & vbTab & "Running"))
-            Assert.True(oSession.Organizer.lblNoOpen.Visible)
+            With oSession.Organizer.lblNoOpen
+                Assert.True(.Visible)
+                Assert.Same(oSession.Organizer.lblNoOpen, oSession.Organizer.GetChildAtPoint(.Location + New Drawing.Size(.Width \ 2, .Height \ 2)))
+            End With
             Assert.False(oSession.Organizer.tbsCycles.Visible)
             Assert.False(oSession.Organizer.tbrMain_Cycle.Enabled)
         End Using
