@@ -346,6 +346,7 @@ Partial Public Class CycleOrganizer
                             cboStepMonComp.Text = .Comparator
                             With .MonitoredVar
                                 ' An empty path and "[Undefined]" both show as "[Undefined]".
+                                cboStepMonVar.Tag = Nothing
                                 If (.VarPath <> "" And .VarPath <> "[Undefined]") Then
                                     cboStepMonVar.Text = .VarPath
                                 Else
@@ -368,6 +369,7 @@ Partial Public Class CycleOrganizer
                                 txtStepMonVarVal.Tag = Nothing
                                 cboStepMonVarUOM.Tag = Nothing
                             End With
+                            cboStepCompVar.Tag = Nothing
                             If .ComparedVar <> "" And .ComparedVar <> "[Undefined]" Then
                                 cboStepCompVar.Text = .ComparedVar
                             Else
