@@ -345,8 +345,8 @@ Partial Public Class CycleOrganizer
                             oTemp = Nothing
                             cboStepMonComp.Text = .Comparator
                             With .MonitoredVar
-                                ' An empty path and "[Undefined]" both show as "[Undefined]".
                                 cboStepMonVar.Tag = Nothing
+                                ' An empty path and "[Undefined]" both show as "[Undefined]".
                                 If (.VarPath <> "" And .VarPath <> "[Undefined]") Then
                                     cboStepMonVar.Text = .VarPath
                                 Else
