@@ -184,7 +184,8 @@ Partial Public Class CycleOrganizer
             Else
 
               For Each oCell In .Selected.Cells
-                If oCell.Row.Index > 0 Then
+                ' Each row is listed once, however many of its cells are selected.
+                If oCell.Row.Index > 0 And Not lstRows.Contains(oCell.Row.Index) Then
                   lstRows.Insert(0, oCell.Row.Index)
                   strList = strList & "    " & COData.Cycles(CurrentCycle).Steps(CurrentStep).Manipulated.Item(oCell.Row.Index).VarPath & vbCrLf
                 End If
@@ -313,6 +314,7 @@ Partial Public Class CycleOrganizer
 
       ADSIMShared.General.DisplayError("PrintReport")
 
+      tmrProgress.Enabled = False
       stbMain_Status.Image = imgProgress.Images("LightOn")
       Me.Cursor = Cursors.Default
 
@@ -504,6 +506,7 @@ Partial Public Class CycleOrganizer
     SigFigPreferenceKey = Registry.CurrentUser.OpenSubKey("Software\AspenTech\AMSystem\21.0\Settings\Preferences", False)
     If SigFigPreferenceKey IsNot Nothing Then
       lSigFig = CInt(SigFigPreferenceKey.GetValue("SigFig"))
+      SigFigPreferenceKey.Close()
     Else
       ' -999999 marks that the preferences key is missing. A missing SigFig value under an
       ' existing key gives 0 instead, because CInt(Nothing) is 0.

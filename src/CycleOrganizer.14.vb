@@ -31,10 +31,11 @@ Partial Public Class CycleOrganizer
                     Next
                     Application.DoEvents()
                     For Each oTemp In oFlow.Tasks
-                        ' Only names longer than "Cycle<n>" that start with it are removed here.
+                        ' Only names longer than "Cycle<n>" that start with it are removed here,
+                        ' and not those that go on with a digit, which belong to cycle 10 and up.
                         ' The exact name is left to the first loop, which also requires
                         ' IsEventTask. With Option Compare Text the prefix test ignores case.
-                        If Len(oTemp.Name) > Len(sTaskname) Then
+                        If Len(oTemp.Name) > Len(sTaskname) And Not Char.IsDigit(oTemp.Name, Len(sTaskname)) Then
                             If Microsoft.VisualBasic.Left(oTemp.Name, Len(sTaskname)) = sTaskname Then
                                 oFlow.DeleteTask(oTemp.Name)
                             End If

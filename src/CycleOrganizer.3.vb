@@ -31,6 +31,9 @@ Partial Public Class CycleOrganizer
                 ' Runs before the context is cleared, because the save prompt only appears while
                 ' ControlContext is set and StoreData is handed that context.
                 UserControl_Terminate()
+                ' A context attached later starts the control again on fresh data.
+                UserControl_Initialize()
+                bUserControl_Show_Done = False
 
                 m_ControlContext = Nothing
 
@@ -77,7 +80,7 @@ Partial Public Class CycleOrganizer
     Private Sub UserControl_Show()
         If ControlContext Is Nothing Then Exit Sub
 
-        ' StartUp runs only once; later calls from VisibleChanged or a new context return here.
+        ' StartUp runs once per context; later calls from VisibleChanged return here.
         If bUserControl_Show_Done = True Then Exit Sub
         ' Any other host context gets only the warning, and the flag stays False, so a later show
         ' checks again.
@@ -98,6 +101,7 @@ Partial Public Class CycleOrganizer
         bCycleUpdate = False
         AMCurrentVars = New AMVarStore
         COData = New CycleData
+        cManipClipboard = New Dictionary(Of Object, Object)
     End Sub
 
     Private Sub UserControl_ReadProperties(ByVal PropBag As Object)
@@ -118,6 +122,7 @@ Partial Public Class CycleOrganizer
                 If storeData.ShowDialog() = DialogResult.Yes Then
                     COData.StoreData(ControlContext)
                 End If
+                storeData.Dispose()
             End If
         End If
 

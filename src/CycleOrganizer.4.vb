@@ -396,7 +396,7 @@ Partial Public Class CycleOrganizer
                 ControlContext.NumDefCycles.Value = 1
                 ControlContext.Cycle_Data(1).NumSteps.Value = 1
 
-                lIdx = COData.LoadData(ControlContext, AMCurrentVars)
+                lIdx = COData.LoadData(ControlContext, If(bIsCSS, cCSSSpecVars, AMCurrentVars))
 
 
                 ' Prepare Cycle Tabs

@@ -301,7 +301,7 @@ Partial Public Class CycleOrganizer
                     'save to store
                     COData.StoreData(ControlContext)
 
-                    PrepareCycleTabs(COData.Cycles.Count, CurrentCycle())
+                    PrepareCycleTabs(COData.Cycles.Count, iCycleNum)
                     EnableCycleItems(True)
 
                     tmrProgress.Enabled = False

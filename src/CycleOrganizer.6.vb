@@ -300,7 +300,7 @@ Partial Public Class CycleOrganizer
                 If Not IsNumeric(.Text) Then
                     MsgBox("The value entered was not" & vbNewLine & "a positive integer or real." & vbNewLine + vbNewLine & "Original value restored.", MsgBoxStyle.Exclamation, "Cycle Options")
                     .Text = CStr(COData.Cycles(iCycle).CycleControls.MaxCycles)
-                ElseIf CInt(.Text) <= 0 Or InStr(1, .Text, ".") Or InStr(1, .Text, ",") Then
+                ElseIf CDbl(.Text) <= 0 Or CDbl(.Text) > Integer.MaxValue Or InStr(1, .Text, ".") Or InStr(1, .Text, ",") Then
                     MsgBox("The value entered was not" & vbNewLine & "a positive integer." & vbNewLine + vbNewLine & "Original value restored.", MsgBoxStyle.Exclamation, "Cycle Options")
                     .Text = CStr(COData.Cycles(iCycle).CycleControls.MaxCycles)
                 Else
@@ -374,7 +374,7 @@ Partial Public Class CycleOrganizer
                 If Not IsNumeric(.Text) Then
                     MsgBox("The value entered was not" & vbNewLine & "a positive integer or real." & vbNewLine + vbNewLine & "Original value restored.", MsgBoxStyle.Exclamation, "Cycle Options")
                     .Text = CStr(COData.Cycles(iCycle).CycleControls.RecordIni)
-                ElseIf CInt(.Text) <= 0 Or InStr(1, .Text, ".") Or InStr(1, .Text, ",") Then
+                ElseIf CDbl(.Text) <= 0 Or CDbl(.Text) > Integer.MaxValue Or InStr(1, .Text, ".") Or InStr(1, .Text, ",") Then
                     MsgBox("The value entered was not" & vbNewLine & "a positive integer." & vbNewLine + vbNewLine & "Original value restored.", MsgBoxStyle.Exclamation, "Cycle Options")
                     .Text = CStr(COData.Cycles(iCycle).CycleControls.RecordIni)
                 Else
@@ -437,7 +437,7 @@ Partial Public Class CycleOrganizer
                 If Not IsNumeric(.Text) Then
                     MsgBox("The value entered was not" & vbNewLine & "a positive integer or real." & vbNewLine + vbNewLine & "Original value restored.", MsgBoxStyle.Exclamation, "Cycle Options")
                     .Text = CStr(COData.Cycles(iCycle).CycleControls.RecordFreq)
-                ElseIf CInt(.Text) <= 0 Or InStr(1, .Text, ".") Or InStr(1, .Text, ",") Then
+                ElseIf CDbl(.Text) <= 0 Or CDbl(.Text) > Integer.MaxValue Or InStr(1, .Text, ".") Or InStr(1, .Text, ",") Then
                     MsgBox("The value entered was not" & vbNewLine & "a positive integer." & vbNewLine + vbNewLine & "Original value restored.", MsgBoxStyle.Exclamation, "Cycle Options")
                     .Text = CStr(COData.Cycles(iCycle).CycleControls.RecordFreq)
                 Else

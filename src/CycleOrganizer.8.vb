@@ -315,8 +315,8 @@ Partial Public Class CycleOrganizer
             ' Hidden during the loop so the grid does not repaint row by row.
             Grid.Visible = False
 
+            ResetRowIndex()
             For Each PV In COData.Cycles(CycleNum).Steps(StepNum).Manipulated
-                ResetRowIndex()
                 ' Every row's ramp fields start at column 5, the ramp target column.
                 ResetColumnIndexToNumber(5)
 

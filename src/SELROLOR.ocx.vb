@@ -101,6 +101,7 @@ Partial Public Class CycleOrganizer
                     Cursor = Cursors.Default
                 End If
                 fAdd.Close()
+                fAdd.Dispose()
                 fAdd = Nothing
             Case "DeleteStep"
                 ' DefaultButton2 makes No the default answer.
@@ -170,7 +171,7 @@ Partial Public Class CycleOrganizer
                                     .Steps.Item(Y).Interactions.Item(X).InteractingStep = Sign(.Steps.Item(Y).Interactions.Item(X).InteractingStep) * NewStepIndex
                                 ElseIf (Abs(.Steps.Item(Y).Interactions.Item(X).InteractingStep) > OrigStepIndex) Then
                                     .Steps.Item(Abs(.Steps.Item(Y).Interactions.Item(X).InteractingStep) + 1).Interactions.Item(X).InteractingStep = Sign(.Steps.Item(Y).Interactions.Item(X).InteractingStep) * Y
-                                    .Steps.Item(Y).Interactions.Item(X).InteractingStep = Sign(.Steps.Item(Y).Interactions.Item(X).InteractingStep) * (.Steps.Item(Y).Interactions.Item(X).InteractingStep + 1)
+                                    .Steps.Item(Y).Interactions.Item(X).InteractingStep = Sign(.Steps.Item(Y).Interactions.Item(X).InteractingStep) * (Abs(.Steps.Item(Y).Interactions.Item(X).InteractingStep) + 1)
                                 ElseIf (Abs(.Steps.Item(Y).Interactions.Item(X).InteractingStep) < OrigStepIndex) Then
                                     .Steps.Item(Abs(.Steps.Item(Y).Interactions.Item(X).InteractingStep)).Interactions.Item(X).InteractingStep = Sign(.Steps.Item(Y).Interactions.Item(X).InteractingStep) * Y
                                 End If
@@ -302,7 +303,7 @@ Partial Public Class CycleOrganizer
                 optStepControl_3.Enabled = Not bIsCSS
                 optStepControl_4.Visible = (.RefStep = 0)
                 ' Step 1 cannot depend on another step because only earlier steps can be chosen.
-                optStepControl_4.Enabled = Not StepNum = 1 And Not bIsCSS
+                optStepControl_4.Enabled = Not StepNum = 1
                 lblOther.Enabled = optStepControl_4.Enabled
                 cboStepDepend.Enabled = optStepControl_4.Enabled And optStepControl_4.Checked
                 txtStepTime.Visible = (.RefStep = 0)

@@ -77,6 +77,9 @@ Public Class EditingTests
                 User.Enter(.txtCycleOption_0, "0")
                 Assert.True(Dialogs.Shown("a positive integer."))
                 Assert.Equal("1", .txtCycleOption_0.Text)
+                Dialogs.Answer("OK")
+                User.Enter(.txtCycleOption_0, "9999999999")
+                Assert.Equal("1", .txtCycleOption_0.Text)
 
                 User.Click(.chkCycleOption_1)
                 Assert.True(.txtCycleOption_3.Enabled)
@@ -155,6 +158,17 @@ Public Class EditingTests
                 Assert.Equal(0, oSteps(1).StepControls.DependentStep)
                 Assert.Equal(0, oSteps(1).StepControls.Controlled)
                 Assert.Equal(0, oSteps(2).Interactions(1).InteractingStep)
+
+                ' A pair stored with signed partners keeps its signs when a step goes in below it.
+                .tbsSteps.SelectedIndex = 1
+                Dialogs.Answer("After", "No", "Before", "No")
+                .MIAddStep.PerformClick()
+                oSteps(2).Interactions(1).InteractingStep = -3
+                oSteps(3).Interactions(1).InteractingStep = -2
+                .tbsSteps.SelectedIndex = 0
+                .MIAddStep.PerformClick()
+                Assert.Equal(-4, oSteps(3).Interactions(1).InteractingStep)
+                Assert.Equal(-3, oSteps(4).Interactions(1).InteractingStep)
             End With
         End Using
     End Sub
@@ -228,7 +242,10 @@ Public Class EditingTests
                 Assert.Equal(500, oManip(1).Value)
                 Assert.Equal("500", .grdManip.Rows(1).Cells(1).Value)
 
-                .grdManip.Rows(1).Selected = True
+                ' Two cells of one row delete that row's variable once.
+                .grdManip.Rows(1).Selected = False
+                .grdManip.Rows(1).Cells(0).Selected = True
+                .grdManip.Rows(1).Cells(1).Selected = True
                 Dialogs.Answer("Yes")
                 .MIDeleteVariables.PerformClick()
                 Assert.Equal("B1.Tw", oManip.Cast(Of SELROLOR.ManipVar).Single().VarPath)

@@ -78,6 +78,11 @@ Public Class StartTests
             Assert.Equal({"B1.P_spec", "B1.y_spec(1)", "B2.P_spec", "B2.y_spec(1)"}, oOffered.OrderBy(Function(s) s))
             Dim oManip As SELROLOR.ManipVar = oSession.Data.Cycles(1).Steps(1).Manipulated("B1.P_spec")
             Assert.Equal(CDbl(oSession.Flowsheet.Resolve("B1.P_spec(1)").Value("CurrentUnits")), oManip.Value)
+
+            ' A later step may end with another step.
+            Dialogs.Answer("After", "No")
+            oSession.Organizer.MIAddStep.PerformClick()
+            Assert.True(oSession.Organizer.optStepControl_4.Enabled)
         End Using
     End Sub
 
@@ -95,6 +100,11 @@ Public Class StartTests
             Assert.Equal(2, oSession.Organizer.tbsSteps.TabCount)
             Assert.Equal("Feed and purge", oSession.Organizer.txtCycleName.Text)
             Assert.Equal(1, CInt(Host.Application.Open(oSession.FilePath).Simulation.Flowsheet.Resolve("CO").NumDefCycles.Value))
+
+            ' Cleared and given the block again, the same control starts afresh.
+            oSession.Organizer.ControlContext = Nothing
+            oSession.Organizer.ControlContext = oSession.Block
+            Assert.Equal(2, oSession.Data.Cycles(1).Steps.Count)
         End Using
     End Sub
 
