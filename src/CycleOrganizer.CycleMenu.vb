@@ -2,8 +2,6 @@ Option Compare Text
 Option Strict Off
 Option Explicit On
 
-Imports ADSIMShared.TokenInfo
-
 Partial Public Class CycleOrganizer
     Inherits System.Windows.Forms.UserControl
 

@@ -9,9 +9,7 @@ Imports System.Windows.Forms.Form
 Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win
 Imports Infragistics.Shared
-Imports Infragistics.Win.UltraWinGrid.ClipboardOperationEventArgs
 Imports System.Runtime.InteropServices
-Imports Infragistics.Util
 Imports ADSIMShared.General
 
 Partial Public Class CycleOrganizer

@@ -1,6 +1,5 @@
 Option Compare Text
 
-Imports SELROLOR.AMTypeLib
 Imports ADSIMShared
 Imports VB = Microsoft.VisualBasic
 

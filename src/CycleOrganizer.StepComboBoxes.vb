@@ -5,7 +5,6 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Imports ADSIMShared.General
-Imports ADSIMShared.ADSIMSharedConst
 Imports SELROLOR.COConst
 Imports general = ADSIMShared.General
 Partial Public Class CycleOrganizer

@@ -1,8 +1,6 @@
 Option Compare Text
 Option Strict Off
 Option Explicit On
-Imports ADSIMShared.TypeDefinitions
-Imports ADSIMShared.Structures
 Imports Infragistics.Win.UltraWinGrid
 Imports System.Windows.Forms
 Imports ADSIMShared
