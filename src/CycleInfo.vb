@@ -70,11 +70,8 @@ Friend Class CycleInfo
         Class_Initialize_Renamed()
     End Sub
     Private Sub Class_Terminate_Renamed()
-        'UPGRADE_NOTE: Object mvarTaskControls may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
         mvarTaskControls = Nothing
-        'UPGRADE_NOTE: Object mvarCycleControls may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
         mvarCycleControls = Nothing
-        'UPGRADE_NOTE: Object mvarSteps may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
         mvarSteps = Nothing
     End Sub
 

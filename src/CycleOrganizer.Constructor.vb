@@ -16,6 +16,8 @@ Partial Public Class CycleOrganizer
 #End Region
 #Region "Private - Grid Initialisation Variables"
     Private bInitialise As Boolean = False      ' Flag - UserControl Initialisation
+    'set to true if the grid has been initialised so that
+    'if values are changed programmatically this does not fire validation in the follow events
     Private bGridInitialise As Boolean = False  ' Flag - Grids Initialisation
     Private bUserControl_Show_Done As Boolean = False   ' User Control Show() has been done.
 #End Region

@@ -13,10 +13,6 @@ Partial Public Class CycleOrganizer
 
     '++ -- UserControl : Draft version --
     Inherits UserControl
-    ' Event Declarations
-
-    'Cycle Organizer Data Members
-
 
     '++ Show not run properly the first time
 

@@ -6,14 +6,6 @@ Imports System.Windows.Forms
 Partial Public Class CycleOrganizer
     Inherits System.Windows.Forms.UserControl
 
-#Region "Declarations: Public Members"
-    ' ADSIM Objects
-
-#End Region
-
-#Region "Declarations: Private"
-#End Region
-
 #Region "Options: Next Cycle Link"
     Private Sub txtCycleOption3_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtCycleOption_3.KeyPress
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)

@@ -326,11 +326,8 @@ Partial Public Class CycleOrganizer
                             MaxCycles = RecordIni + (RecordFreq * ((iCycles \ RecordFreq) + 1))
                             COData.Cycles(iCycle).CycleControls.MaxCycles = MaxCycles
                             .Text = CStr(MaxCycles)
-                            'UPGRADE_TODO: Couldn't resolve default property of object oApp.Msg(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             oApp.Msg(" ")
-                            'UPGRADE_TODO: Couldn't resolve default property of object oApp.Msg(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             oApp.Msg("The maximum number of cycles has been modified")
-                            'UPGRADE_TODO: Couldn't resolve default property of object oApp.Msg(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             oApp.Msg("to " & CStr(MaxCycles) & " to ensure the last cycle is recorded.")
                         End If
                         ' A generated cycle takes the new limit straight into the control context,
@@ -401,11 +398,8 @@ Partial Public Class CycleOrganizer
                             ' edited. Clearing the tag stops a later Enter or Escape there from
                             ' acting on the value written here.
                             txtCycleOption_0.Tag = Nothing
-                            'UPGRADE_TODO: Couldn't resolve default property of object oApp.Msg(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             oApp.Msg(" ")
-                            'UPGRADE_TODO: Couldn't resolve default property of object oApp.Msg(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             oApp.Msg("The maximum number of cycles has been modified")
-                            'UPGRADE_TODO: Couldn't resolve default property of object oApp.Msg(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             oApp.Msg("to " & CStr(MaxCycles) & " to ensure the last cycle is recorded.")
                         End If
                         'Mark the changes
@@ -461,11 +455,8 @@ Partial Public Class CycleOrganizer
                             ' Clears the tag that TextChanged set when the adjusted MaxCycles was
                             ' written, so no edit is left pending in that box.
                             txtCycleOption_0.Tag = Nothing
-                            'UPGRADE_TODO: Couldn't resolve default property of object oApp.Msg(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             oApp.Msg(" ")
-                            'UPGRADE_TODO: Couldn't resolve default property of object oApp.Msg(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             oApp.Msg("The maximum number of cycles has been modified")
-                            'UPGRADE_TODO: Couldn't resolve default property of object oApp.Msg(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             oApp.Msg("to " & CStr(MaxCycles) & " to ensure the last cycle is recorded.")
                         End If
                         'Mark the changes

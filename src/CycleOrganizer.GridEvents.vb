@@ -5,12 +5,6 @@ Imports Infragistics.Win.UltraWinGrid
 Partial Public Class CycleOrganizer
     Inherits System.Windows.Forms.UserControl
 
-#Region " Variables "
-    'set to true if the grid has been initialised so that
-    'if values are changed programmatically this does not fire validation in the follow events
-
-#End Region
-
 #Region "Manipulated Vars Grid"
     Private Sub grdManip_AfterCellUpdate(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.CellEventArgs) Handles grdManip.AfterCellUpdate
 

@@ -10,9 +10,6 @@ Imports general = ADSIMShared.General
 Partial Public Class CycleOrganizer
 	Inherits System.Windows.Forms.UserControl
 
-#Region "Windows Form Designer generated code "
-#End Region
-
     Private Sub cboStepDepend_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboStepDepend.SelectedIndexChanged
         Dim CurrentStepNo As Integer
         Dim CurrentCycleNo As Integer
@@ -251,7 +248,6 @@ Partial Public Class CycleOrganizer
                     ' and step the entry belongs to.
                     .Tag = CurrentCycle() & "|" & CurrentStep()
                 End If
-                'UPGRADE_NOTE: Object cboStepMonVar may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
             End With
             eventArgs.KeyChar = Chr(KeyAscii)
             If KeyAscii = 0 Then eventArgs.Handled = True
@@ -293,7 +289,6 @@ Partial Public Class CycleOrganizer
                     End If
                 End If
 
-                'UPGRADE_NOTE: Object cboStepMonVar may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
             End With
 
         Catch ex As Exception

@@ -7,10 +7,6 @@ Imports ADSIMShared.General
 Partial Public Class CycleOrganizer
     Inherits System.Windows.Forms.UserControl
 
-    ' ADSIM variables that need to be retained between calls
-
-    ' Property-derived variables.
-
     ''' <summary>
     ''' Escape restores the stored monitored value. Enter validates the text and stores it. Both
     ''' clear the pending-edit Tag.

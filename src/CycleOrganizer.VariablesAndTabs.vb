@@ -13,20 +13,6 @@ Imports Infragistics.Win.UltraWinGrid
 Partial Public Class CycleOrganizer
   Inherits System.Windows.Forms.UserControl
 
-#Region " Windows Control Variables "
-
-  ' CSS Specification Variables
-
-  ' AMSystem file and application variables
-
-  ' Cycle organizer variables
-
-  ' AMSystem preference variables
-
-  ' Model type
-
-#End Region
-
 #Region " Private Methods: Windows Control "
 
   ''' <summary>
