@@ -1,5 +1,5 @@
 ''' <summary>
-''' Codes that the rest of the control compares as plain numbers.
+''' Codes that the control's data and views share.
 ''' </summary>
 Friend Module COConst
 
@@ -10,15 +10,6 @@ Friend Module COConst
         VarControl2 = 2
         ExprControl = 3
         CondControl = 4
-    End Enum
-
-    Public Enum AMControlledBy
-        Time = 0
-        External = 4
-    End Enum
-
-    Public Enum VariableFlags
-        cpeDependentStepTime = 4
     End Enum
 
 End Module

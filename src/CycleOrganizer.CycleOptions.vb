@@ -21,14 +21,14 @@ Partial Public Class CycleOrganizer
 
         ' Tag holds the cycle index being edited. When Tag is Nothing, Esc and Enter pass through
         ' unhandled.
-        If KeyAscii = 27 And oTextBox.Tag IsNot Nothing Then
+        If KeyAscii = System.Windows.Forms.Keys.Escape And oTextBox.Tag IsNot Nothing Then
             ' ESC key
             iIndex = CInt(oTextBox.Tag)
             ' Esc discards the edit by restoring the stored tolerance.
             oTextBox.Text = COData.Cycles(iIndex).CycleControls.ConvTol
             oTextBox.Tag = Nothing
             KeyAscii = 0
-        ElseIf KeyAscii = 13 And oTextBox.Tag IsNot Nothing Then
+        ElseIf KeyAscii = System.Windows.Forms.Keys.Return And oTextBox.Tag IsNot Nothing Then
             iIndex = CInt(oTextBox.Tag)
             If Not IsNumeric(oTextBox.Text) Then
                 MsgBox("The value entered was not" & vbNewLine & "a positive integer or real." & vbNewLine & vbNewLine &
@@ -92,19 +92,19 @@ Partial Public Class CycleOrganizer
     Private Sub txtCycleOption0_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtCycleOption_0.Leave
         ' Leaving the box replays Enter, so moving focus commits or rejects the edit the same way
         ' the key does.
-        txtCycleOption0_KeyPress(eventSender, New System.Windows.Forms.KeyPressEventArgs(ChrW(13)))
+        txtCycleOption0_KeyPress(eventSender, New System.Windows.Forms.KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Sub txtCycleOption1_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtCycleOption_1.Leave
-        txtCycleOption1_KeyPress(eventSender, New System.Windows.Forms.KeyPressEventArgs(ChrW(13)))
+        txtCycleOption1_KeyPress(eventSender, New System.Windows.Forms.KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Sub txtCycleOption2_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtCycleOption_2.Leave
-        txtCycleOption2_KeyPress(eventSender, New System.Windows.Forms.KeyPressEventArgs(ChrW(13)))
+        txtCycleOption2_KeyPress(eventSender, New System.Windows.Forms.KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Sub txtCycleOption3_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtCycleOption_3.Leave
-        txtCycleOption3_KeyPress(eventSender, New System.Windows.Forms.KeyPressEventArgs(ChrW(13)))
+        txtCycleOption3_KeyPress(eventSender, New System.Windows.Forms.KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Sub cboCycleOption_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboCycleOption.SelectedIndexChanged

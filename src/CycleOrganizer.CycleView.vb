@@ -21,14 +21,14 @@ Partial Public Class CycleOrganizer
                     ' When the cycle is not activated, every step's time is zeroed.
                     If .TaskControls.Activated Then
                         'Check that step duration is active
-                        If .Steps.Item(iStep).StepControls.Controlled = 0 And Not (.Steps.Item(iStep).Interactions.Present And .Steps.Item(iStep).RefStep <> 0) Then
+                        If .Steps.Item(iStep).StepControls.Controlled = Controlled.TimeControl And Not (.Steps.Item(iStep).Interactions.Present And .Steps.Item(iStep).RefStep <> 0) Then
                             'Active steps are preset to their input time
                             ControlContext.Step_Time(iStep).Value(.Steps.Item(iStep).StepControls.StepTime.Units) = .Steps.Item(iStep).StepControls.StepTime.Value
                         Else
                             'Check is step is linked to another and pick up the duration from the controlling step
-                            If Not (.Steps.Item(iStep).StepControls.Controlled = 0 Or .Steps.Item(iStep).StepControls.Controlled = 4) And Not (.Steps.Item(iStep).Interactions.Present And .Steps.Item(iStep).RefStep <> 0) Then
+                            If Not (.Steps.Item(iStep).StepControls.Controlled = Controlled.TimeControl Or .Steps.Item(iStep).StepControls.Controlled = Controlled.CondControl) And Not (.Steps.Item(iStep).Interactions.Present And .Steps.Item(iStep).RefStep <> 0) Then
                                 'Inactive steps are set to zero
-                                If .Steps.Item(iStep).StepControls.Controlled = 0 Then
+                                If .Steps.Item(iStep).StepControls.Controlled = Controlled.TimeControl Then
                                     ControlContext.Step_Time(iStep).Value(.Steps.Item(iStep).StepControls.StepTime.Units) = .Steps.Item(iStep).StepControls.StepTime.Value
                                 Else
                                     'Steps with Controlled = 1,2,3 are set to zero
@@ -38,8 +38,8 @@ Partial Public Class CycleOrganizer
                                 ' Steps with Controlled = 4 copy the time of their DependentStep,
                                 ' but only when that step has its own duration (Controlled = 0).
                                 ' Otherwise they get zero. The link is followed one level only.
-                                If .Steps.Item(iStep).StepControls.Controlled = 4 And Not (.Steps.Item(iStep).Interactions.PresentP(iStep) And .Steps.Item(iStep).RefStep <> 0) Then
-                                    If .Steps(.Steps.Item(iStep).StepControls.DependentStep).StepControls.Controlled = 0 Then
+                                If .Steps.Item(iStep).StepControls.Controlled = Controlled.CondControl And Not (.Steps.Item(iStep).Interactions.PresentP(iStep) And .Steps.Item(iStep).RefStep <> 0) Then
+                                    If .Steps(.Steps.Item(iStep).StepControls.DependentStep).StepControls.Controlled = Controlled.TimeControl Then
                                         ' Value is indexed by the source step's units, so the
                                         ' copied number keeps the units it was entered in.
                                         ControlContext.Step_Time(iStep).Value(.Steps.Item(.Steps.Item(iStep).StepControls.DependentStep).StepControls.StepTime.Units) = .Steps.Item(.Steps.Item(iStep).StepControls.DependentStep).StepControls.StepTime.Value
@@ -50,7 +50,7 @@ Partial Public Class CycleOrganizer
                                     ' Linked steps take the time of RefStep by the same rule: its
                                     ' value when that step is Controlled = 0, and zero otherwise.
                                     If .Steps.Item(iStep).Interactions.Present() And .Steps.Item(iStep).RefStep <> 0 Then
-                                        If .Steps.Item(.Steps.Item(iStep).RefStep).StepControls.Controlled = 0 Then
+                                        If .Steps.Item(.Steps.Item(iStep).RefStep).StepControls.Controlled = Controlled.TimeControl Then
                                             ControlContext.Step_Time(iStep).Value(.Steps.Item(.Steps.Item(iStep).RefStep).StepControls.StepTime.Units) = .Steps.Item(.Steps.Item(iStep).RefStep).StepControls.StepTime.Value
                                         Else
                                             ControlContext.Step_Time(iStep).Value = 0

@@ -129,25 +129,25 @@ Partial Public Class CycleOrganizer
                     'b. if we aren't the ramptime should be <= the ramptime of the dependent/interacting variable
                     If IsNumeric(sNewCellValue) Then
                         'ramptime is a numeric value...
-                        If COData.Cycles(iCycle).Steps(iStep).RefStep = 0 And (((COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled <> AMControlledBy.Time And COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled <> AMControlledBy.External) And CDbl(sNewCellValue) > 0) _
-                        Or (COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled = AMControlledBy.Time And CDbl(sNewCellValue) <= COData.Cycles(iCycle).Steps(iStep).StepControls.StepTime.Value And CDbl(sNewCellValue) > 0)) Then
+                        If COData.Cycles(iCycle).Steps(iStep).RefStep = 0 And (((COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled <> Controlled.TimeControl And COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled <> Controlled.CondControl) And CDbl(sNewCellValue) > 0) _
+                        Or (COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled = Controlled.TimeControl And CDbl(sNewCellValue) <= COData.Cycles(iCycle).Steps(iStep).StepControls.StepTime.Value And CDbl(sNewCellValue) > 0)) Then
                             'we are giving a valid ramptime value 1
                             If oVariable.RampControls.RampTime.Value <> CDbl(sNewCellValue) Then
                                 oVariable.RampControls.RampTime.Value = CDbl(sNewCellValue)
                                 CycleDirty(iCycle, False)
                             End If
-                        ElseIf COData.Cycles(iCycle).Steps(iStep).RefStep = 0 And COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled = AMControlledBy.External Then
+                        ElseIf COData.Cycles(iCycle).Steps(iStep).RefStep = 0 And COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled = Controlled.CondControl Then
                             ' An externally controlled step is checked against the step its
                             ' dependency chain resolves to, not against its own timing.
-                            If (COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.Controlled <> AMControlledBy.Time And CDbl(sNewCellValue) > 0) _
-                            Or (COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.Controlled = AMControlledBy.Time And CDbl(sNewCellValue) <= COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.StepTime.Value And CDbl(sNewCellValue) > 0) Then
+                            If (COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.Controlled <> Controlled.TimeControl And CDbl(sNewCellValue) > 0) _
+                            Or (COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.Controlled = Controlled.TimeControl And CDbl(sNewCellValue) <= COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.StepTime.Value And CDbl(sNewCellValue) > 0) Then
                                 'we are giving a valid ramptime value 5 - variable dependency
                                 If oVariable.RampControls.RampTime.Value <> CDbl(sNewCellValue) Then
                                     oVariable.RampControls.RampTime.Value = CDbl(sNewCellValue)
                                     CycleDirty(iCycle, False)
                                 End If
                             Else
-                                If COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.Controlled = AMControlledBy.Time Then
+                                If COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.Controlled = Controlled.TimeControl Then
                                     MsgBox("The value you have entered" & vbNewLine & "for " & sVarPath & "'s ramp time" & vbNewLine & "in step " & iStep & " does not correspond" & vbNewLine & "with the dependent step time" & vbNewLine & "(step " & COData.RootStepDependency(iCycle, iStep) & ", length " & SigFigFormat(lSigFig, COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.StepTime.Value) & " " & COData.Cycles(iCycle).Steps(COData.RootStepDependency(iCycle, iStep)).StepControls.StepTime.Units & ") or is <= 0." & vbNewLine & vbNewLine & "Entry ignored!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Edit Manipulated Variable")
                                 Else
                                     MsgBox("The value you have entered" & vbNewLine & "for " & sVarPath & "'s ramp time" & vbNewLine & "in step " & iStep & " is <= 0." & vbNewLine & vbNewLine & "Entry ignored!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Edit Manipulated Variable")
@@ -161,15 +161,15 @@ Partial Public Class CycleOrganizer
 
                             'refstep is a variable interaction 2 or 4...
                             'you must have a ramp time that is <= the ramp time of the  referenced variable...
-                            If (COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.Controlled <> AMControlledBy.Time And CDbl(sNewCellValue) > 0) _
-                            Or (COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.Controlled = AMControlledBy.Time And CDbl(sNewCellValue) <= COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.StepTime.Value And CDbl(sNewCellValue) > 0) Then
+                            If (COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.Controlled <> Controlled.TimeControl And CDbl(sNewCellValue) > 0) _
+                            Or (COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.Controlled = Controlled.TimeControl And CDbl(sNewCellValue) <= COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.StepTime.Value And CDbl(sNewCellValue) > 0) Then
                                 'we are giving a valid ramptime value
                                 If oVariable.RampControls.RampTime.Value <> CDbl(sNewCellValue) Then
                                     oVariable.RampControls.RampTime.Value = CDbl(sNewCellValue)
                                     CycleDirty(iCycle, False)
                                 End If
                             Else
-                                If COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.Controlled = AMControlledBy.Time Then
+                                If COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.Controlled = Controlled.TimeControl Then
                                     MsgBox("The value you have entered" & vbNewLine & "for " & sVarPath & "'s ramp time" & vbNewLine & "in step " & iStep & " does not" & vbNewLine & "correspond with the interacting" & vbNewLine & "time driven step " & COData.Cycles(iCycle).Steps(iStep).RefStep & " (length" & vbNewLine & SigFigFormat(lSigFig, COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.StepTime.Value) & " " & COData.Cycles(iCycle).Steps(COData.Cycles(iCycle).Steps(iStep).RefStep).StepControls.StepTime.Units & ") or is <= 0." & vbNewLine & vbNewLine & "Entry ignored!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Edit Manipulated Variable")
                                 Else
                                     MsgBox("The value you have entered" & vbNewLine & "for " & sVarPath & "'s ramp time" & vbNewLine & "in step " & iStep & " is <= 0." & vbNewLine & vbNewLine & "Entry ignored!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Edit Manipulated Variable")
@@ -181,7 +181,7 @@ Partial Public Class CycleOrganizer
                             End If
                         Else
                             'you must have a ramp time that is consistant with it's step time...
-                            If COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled = AMControlledBy.Time Then
+                            If COData.Cycles(iCycle).Steps(iStep).StepControls.Controlled = Controlled.TimeControl Then
                                 MsgBox("The value you have entered" & vbNewLine & "for " & sVarPath & "'s ramp time" & vbNewLine & "in step " & iStep & " does not" & vbNewLine & "correspond with the step time" & vbNewLine & " (length " & SigFigFormat(lSigFig, COData.Cycles(iCycle).Steps(iStep).StepControls.StepTime.Value) & " " & COData.Cycles(iCycle).Steps(iStep).StepControls.StepTime.Units & ") or is <= 0." & vbNewLine & vbNewLine & "Entry ignored!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Edit Manipulated Variable")
                             Else
                                 MsgBox("The value you have entered" & vbNewLine & "for " & sVarPath & "'s ramp time" & vbNewLine & "in step " & iStep & " is <= 0." & vbNewLine & vbNewLine & "Entry ignored!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Edit Manipulated Variable")

@@ -93,7 +93,7 @@ Partial Public Class CycleOrganizer
             vlCol.ValueListItems.Clear()
             vlCol.ValueListItems.Add(RAMPLED_NO, RAMPLED_NO)
             vlCol.ValueListItems.Add(RAMPLED_LINEAR, RAMPLED_LINEAR)
-            vlCol.ValueListItems.Add("S", "S")
+            vlCol.ValueListItems.Add(RAMPLED_S, RAMPLED_S)
         Catch ex As Exception
             Dim sError As String = ex.Message & vbNewLine & ex.Source & vbNewLine & ex.StackTrace
             MsgBox("Unhandled exception: " & vbNewLine & sError)
@@ -195,7 +195,7 @@ Partial Public Class CycleOrganizer
                             nRampType = 0
                         Case RAMPLED_LINEAR
                             nRampType = 1
-                        Case "S"
+                        Case RAMPLED_S
                             nRampType = 2
                         Case Else
                             Exit Sub
@@ -213,7 +213,7 @@ Partial Public Class CycleOrganizer
                         ' any nonzero Controlled gets the event-driven warning. Both only warn and
                         ' never block the change.
                         If (COData.Cycles(nCycle).Steps(nStep).Interactions.Present Or _
-                            (COData.Cycles(nCycle).Steps(nStep).StepControls.Controlled = 4 And COData.Cycles(nCycle).Steps(nStep).StepControls.DependentStep <> 0 And (Not COData.Cycles(nCycle).Steps(nStep).Interactions.PresentP(nStep)))) Then
+                            (COData.Cycles(nCycle).Steps(nStep).StepControls.Controlled = Controlled.CondControl And COData.Cycles(nCycle).Steps(nStep).StepControls.DependentStep <> 0 And (Not COData.Cycles(nCycle).Steps(nStep).Interactions.PresentP(nStep)))) Then
                             MsgBox("You are adding a ramp to a step" & vbCrLf & "involved in an interaction or that is" & vbCrLf & "dependent on another step." & vbCrLf & vbCrLf & "Caution must be exercised" & vbCrLf & "with ramp times!", MsgBoxStyle.Exclamation, "Activate Ramp")
                         Else
                             If COData.Cycles(nCycle).Steps(nStep).StepControls.Controlled Then
@@ -230,7 +230,7 @@ Partial Public Class CycleOrganizer
                         ' always copied from the step time, so a zero ramp time still converts
                         ' like the step time.
                         If COData.Interactions.Count <= 0 Then
-                            If COData.Cycles(nCycle).Steps(nStep).StepControls.Controlled = 0 Then
+                            If COData.Cycles(nCycle).Steps(nStep).StepControls.Controlled = Controlled.TimeControl Then
                                 PV.RampControls.RampTime.Value = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.Value
                                 PV.RampControls.RampTime.Units = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.Units
                                 PV.RampControls.RampTime.BaseUOM = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.BaseUOM
@@ -247,7 +247,7 @@ Partial Public Class CycleOrganizer
                             ' RefStep is used as an index into the same cycle's Steps; when it is
                             ' set, the referenced step's time is used instead of this step's.
                             If COData.Cycles(nCycle).Steps(nStep).RefStep > 0 Then
-                                If COData.Cycles(nCycle).Steps(COData.Cycles(nCycle).Steps(nStep).RefStep).StepControls.Controlled = 0 Then
+                                If COData.Cycles(nCycle).Steps(COData.Cycles(nCycle).Steps(nStep).RefStep).StepControls.Controlled = Controlled.TimeControl Then
                                     PV.RampControls.RampTime.Value = COData.Cycles(nCycle).Steps(COData.Cycles(nCycle).Steps(nStep).RefStep).StepControls.StepTime.Value
                                     PV.RampControls.RampTime.Units = COData.Cycles(nCycle).Steps(COData.Cycles(nCycle).Steps(nStep).RefStep).StepControls.StepTime.Units
                                     PV.RampControls.RampTime.BaseUOM = COData.Cycles(nCycle).Steps(COData.Cycles(nCycle).Steps(nStep).RefStep).StepControls.StepTime.BaseUOM
@@ -263,14 +263,14 @@ Partial Public Class CycleOrganizer
                             Else
                                 ' A Controlled value of 4 with a dependent step copies the step
                                 ' time even though the step is controlled.
-                                If COData.Cycles(nCycle).Steps(nStep).StepControls.Controlled = 4 And COData.Cycles(nCycle).Steps(nStep).StepControls.DependentStep <> 0 Then
+                                If COData.Cycles(nCycle).Steps(nStep).StepControls.Controlled = Controlled.CondControl And COData.Cycles(nCycle).Steps(nStep).StepControls.DependentStep <> 0 Then
                                     PV.RampControls.RampTime.Value = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.Value
                                     PV.RampControls.RampTime.Units = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.Units
                                     PV.RampControls.RampTime.BaseUOM = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.BaseUOM
                                     PV.RampControls.RampTime.UOMMult = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.UOMMult
                                     PV.RampControls.RampTime.UOMOffset = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.UOMOffset
                                 Else
-                                    If COData.Cycles(nCycle).Steps(nStep).StepControls.Controlled = 0 Then
+                                    If COData.Cycles(nCycle).Steps(nStep).StepControls.Controlled = Controlled.TimeControl Then
                                         PV.RampControls.RampTime.Value = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.Value
                                         PV.RampControls.RampTime.Units = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.Units
                                         PV.RampControls.RampTime.BaseUOM = COData.Cycles(nCycle).Steps(nStep).StepControls.StepTime.BaseUOM

@@ -169,7 +169,7 @@ Partial Public Class CycleOrganizer
                                                 ' Any nonzero RefStep counts as set.
                                                 If .RefStep Then
                                                     .StepControls.StepTimeNodes = COData.Cycles(lCurCycle).Steps(.RefStep).StepControls.StepTimeNodes
-                                                ElseIf (.StepControls.Controlled = VariableFlags.cpeDependentStepTime) And .StepControls.DependentStep Then
+                                                ElseIf (.StepControls.Controlled = Controlled.CondControl) And .StepControls.DependentStep Then
                                                     .StepControls.StepTimeNodes = COData.Cycles(lCurCycle).Steps(.StepControls.DependentStep).StepControls.StepTimeNodes
                                                 End If
                                             End With

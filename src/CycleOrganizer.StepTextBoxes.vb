@@ -87,7 +87,7 @@ Partial Public Class CycleOrganizer
     End Sub
     Private Sub txtStepMonVarVal_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepMonVarVal.Leave
         ' Leaving the box commits as if Enter were pressed. With a Nothing Tag this does nothing.
-        txtStepMonVarVal_KeyPress(txtStepMonVarVal, New System.Windows.Forms.KeyPressEventArgs(Chr(13)))
+        txtStepMonVarVal_KeyPress(txtStepMonVarVal, New System.Windows.Forms.KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Sub txtStepName_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepName.TextChanged
@@ -138,7 +138,7 @@ Partial Public Class CycleOrganizer
 
     End Sub
     Private Sub txtStepName_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepName.Leave
-        txtStepName_KeyPress(txtStepName, New System.Windows.Forms.KeyPressEventArgs(Chr(13)))
+        txtStepName_KeyPress(txtStepName, New System.Windows.Forms.KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Sub txtStepMonVarVal_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepMonVarVal.TextChanged
@@ -188,7 +188,7 @@ Partial Public Class CycleOrganizer
 
     End Sub
     Private Sub txtStepExp_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepExp.Leave
-        txtStepExp_KeyPress(txtStepExp, New System.Windows.Forms.KeyPressEventArgs(Chr(13)))
+        txtStepExp_KeyPress(txtStepExp, New System.Windows.Forms.KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Sub txtStepOpt_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepOpt.TextChanged
@@ -265,7 +265,7 @@ Partial Public Class CycleOrganizer
         End Try
     End Sub
     Private Sub txtStepOpt_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepOpt.Leave
-        txtStepOpt_KeyPress(txtStepOpt, New System.Windows.Forms.KeyPressEventArgs(Chr(13)))
+        txtStepOpt_KeyPress(txtStepOpt, New System.Windows.Forms.KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Sub txtStepTime_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepTime.TextChanged
@@ -366,7 +366,7 @@ Partial Public Class CycleOrganizer
         End Try
     End Sub
     Private Sub txtStepTime_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtStepTime.Leave
-        txtStepTime_KeyPress(txtStepTime, New System.Windows.Forms.KeyPressEventArgs(Chr(13)))
+        txtStepTime_KeyPress(txtStepTime, New System.Windows.Forms.KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Sub cboStepCompVar_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboStepCompVar.SelectedIndexChanged

@@ -201,13 +201,13 @@ Partial Public Class CycleOrganizer
                     With .Steps.Item(X)
                         ' Only steps ended by another step (option 4) that are not time controlled
                         ' by a RefStep carry a DependentStep to fix.
-                        If (.RefStep = 0 And .StepControls.Controlled = 4) Then
+                        If (.RefStep = 0 And .StepControls.Controlled = Controlled.CondControl) Then
                             ' A step that depended on the deleted one falls back to Controlled 0,
                             ' the time option. Higher references shift down one, so deleting step
                             ' 3 turns a reference to 5 into 4.
                             If (.StepControls.DependentStep = StepIndex) Then
                                 .StepControls.DependentStep = 0
-                                .StepControls.Controlled = 0
+                                .StepControls.Controlled = Controlled.TimeControl
                             ElseIf (.StepControls.DependentStep > StepIndex) Then
                                 .StepControls.DependentStep = .StepControls.DependentStep - 1
                             End If
@@ -528,7 +528,7 @@ Partial Public Class CycleOrganizer
             Select Case oVar.RampControls.RampType
                 Case 0 : DecorateCellsForNextColumn(grdManip, RAMPLED_NO, False)
                 Case 1 : DecorateCellsForNextColumn(grdManip, RAMPLED_LINEAR, False)
-                Case 2 : DecorateCellsForNextColumn(grdManip, "S", False)
+                Case 2 : DecorateCellsForNextColumn(grdManip, RAMPLED_S, False)
             End Select
             CreateRampedItems()
             grdManip.DisplayLayout.Bands(0).Columns.Item(iCol).Tag = CurrentCycle() & "|" & CurrentStep()
