@@ -156,7 +156,7 @@ Public Class EditingTests
                 Dialogs.Answer("Yes")
                 .MIDeleteStep.PerformClick()
                 Assert.Equal(0, oSteps(1).StepControls.DependentStep)
-                Assert.Equal(0, oSteps(1).StepControls.Controlled)
+                Assert.Equal(SELROLOR.Controlled.TimeControl, oSteps(1).StepControls.Controlled)
                 Assert.Equal(0, oSteps(2).Interactions(1).InteractingStep)
 
                 ' A pair stored with signed partners keeps its signs when a step goes in below it.
@@ -189,7 +189,7 @@ Public Class EditingTests
                 .cboStepMonComp.SelectedItem = "<"
                 .cboStepMonVarUOM.SelectedItem = "C"
                 With oSteps(1).StepControls
-                    Assert.Equal(1, .Controlled)
+                    Assert.Equal(SELROLOR.Controlled.VarControl, .Controlled)
                     Assert.Equal("B1.T", .MonitoredVar.VarPath)
                     Assert.Equal("<", .Comparator)
                     Assert.Equal(26.85, .MonitoredVar.Value, 9)

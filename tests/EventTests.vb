@@ -114,7 +114,7 @@ Public Class EventTests
             With oSession.Organizer
                 Dim oControls As SELROLOR.StepControls = oSession.Data.Cycles(1).Steps(1).StepControls
                 User.Click(.optStepControl_3)
-                Assert.Equal(3, oControls.Controlled)
+                Assert.Equal(SELROLOR.Controlled.ExprControl, oControls.Controlled)
                 Assert.True(.txtStepExp.Enabled)
                 Assert.False(.txtStepTime.Enabled)
 
@@ -128,7 +128,7 @@ Public Class EventTests
                 Assert.Equal("B1.T < 300", oControls.Expression)
 
                 User.Click(.optStepControl_0)
-                Assert.Equal(0, oControls.Controlled)
+                Assert.Equal(SELROLOR.Controlled.TimeControl, oControls.Controlled)
                 Assert.True(.txtStepTime.Enabled)
             End With
         End Using

@@ -117,11 +117,11 @@ Friend Module User
     ''' <summary>Types Text into the box and presses Enter.</summary>
     Public Sub Enter(ByVal Box As Control, ByVal Text As String)
         Box.Text = Text
-        Raise(Box, "KeyPress", New KeyPressEventArgs(ChrW(13)))
+        Raise(Box, "KeyPress", New KeyPressEventArgs(ChrW(Keys.Return)))
     End Sub
 
     Public Sub Escape(ByVal Box As Control)
-        Raise(Box, "KeyPress", New KeyPressEventArgs(ChrW(27)))
+        Raise(Box, "KeyPress", New KeyPressEventArgs(ChrW(Keys.Escape)))
     End Sub
 
     Public Sub Pump()

@@ -56,7 +56,7 @@ Public Class ModelTests
         Dim oSteps As New Steps
         With oSteps.Add(0)
             .Description = "Feed"
-            .StepControls.Controlled = 1
+            .StepControls.Controlled = Controlled.VarControl
             .StepControls.MonitoredVar.VarPath = "B1.T"
             .StepControls.MonitoredVar.Value = 300
             .StepControls.Comparator = "<"
@@ -117,7 +117,7 @@ Public Class ModelTests
             oData.CheckInteractions(2)
             .Steps(1).Interactions(1).InteractingStep = 3
             .Steps(3).Interactions(1).InteractingStep = 1
-            .Steps(2).StepControls.Controlled = 4
+            .Steps(2).StepControls.Controlled = Controlled.CondControl
             .Steps(2).StepControls.DependentStep = 1
             .Steps(2).StepControls.StepTimeNodes = 9
             .Steps(2).StepControls.MonitoredVar.VarPath = "B1.T"
@@ -151,15 +151,15 @@ Public Class ModelTests
     Public Sub RootStepDependencyFollowsTheChain()
         Dim oData As New CycleData
         With NewCycle(oData, 3)
-            .Steps(2).StepControls.Controlled = 4
+            .Steps(2).StepControls.Controlled = Controlled.CondControl
             .Steps(2).StepControls.DependentStep = 1
-            .Steps(3).StepControls.Controlled = 4
+            .Steps(3).StepControls.Controlled = Controlled.CondControl
             .Steps(3).StepControls.DependentStep = 2
         End With
         Assert.Equal(1, oData.RootStepDependency(1, 3))
         Assert.Equal(1, oData.RootStepDependency(1, 1))
         ' A step that names a step but ends on its own time is its own root.
-        oData.Cycles(1).Steps(3).StepControls.Controlled = 0
+        oData.Cycles(1).Steps(3).StepControls.Controlled = Controlled.TimeControl
         Assert.Equal(3, oData.RootStepDependency(1, 3))
     End Sub
 
@@ -168,7 +168,7 @@ Public Class ModelTests
         Dim oApp As Host.Application = Open("Sample.flowsheet")
         Dim oData As New CycleData
         With NewCycle(oData, 2)
-            .Steps(2).StepControls.Controlled = 4
+            .Steps(2).StepControls.Controlled = Controlled.CondControl
             .Steps(2).StepControls.DependentStep = 1
             .Steps(2).Manipulated.Add("B1.P_feed", 3, "bar", "Fixed").RampControls.RampTime.Value = 15
             .Steps(2).Manipulated.Add("B1.T_feed", 25, "C", "Fixed").RampControls.RampTime.Value = 0.1
@@ -194,7 +194,7 @@ Public Class ModelTests
         With NewCycle(oData, 3)
             .Steps(1).Interactions.Add("I1", 3)
             .Steps(3).Interactions.Add("I1", 1)
-            .Steps(3).StepControls.Controlled = 4
+            .Steps(3).StepControls.Controlled = Controlled.CondControl
             .Steps(3).StepControls.DependentStep = 2
         End With
         oData.CheckInteractions(1)
@@ -202,7 +202,7 @@ Public Class ModelTests
             Assert.Equal(0, .Steps(1).RefStep)
             Assert.Equal(1, .Steps(3).RefStep)
             Assert.Equal(0, .Steps(3).StepControls.DependentStep)
-            Assert.Equal(0, .Steps(3).StepControls.Controlled)
+            Assert.Equal(Controlled.TimeControl, .Steps(3).StepControls.Controlled)
             Assert.Equal(2, .Steps(2).Interactions.Count)
         End With
     End Sub
@@ -247,7 +247,7 @@ Public Class ModelTests
             .Steps(1).StepControls.StepTime.Value = 2
             .Steps(1).StepControls.StepTime.UOMMult = 60
             .Steps(1).Manipulated.Add("B1.P_feed", 300, "kPa", "Fixed").UOMMult = 0.01
-            .Steps(2).StepControls.Controlled = 1
+            .Steps(2).StepControls.Controlled = Controlled.VarControl
             .Steps(2).StepControls.MonitoredVar.VarPath = "B1.T"
             .Steps(2).StepControls.MonitoredVar.Value = 26.85
             .Steps(2).StepControls.MonitoredVar.UOMOffset = 273.15
@@ -257,7 +257,7 @@ Public Class ModelTests
                 .RampControls.TargetValue = 50
                 .RampControls.RampTime.Value = 30
             End With
-            .Steps(3).StepControls.Controlled = 2
+            .Steps(3).StepControls.Controlled = Controlled.VarControl2
             .Steps(3).StepControls.MonitoredVar.VarPath = "B1.P"
             .Steps(3).StepControls.Comparator = "<"
             .Steps(3).StepControls.ComparedVar = "B2.P"
@@ -265,9 +265,9 @@ Public Class ModelTests
             .Steps(3).Others.ExecuteScript = True
             .Steps(3).Others.ScriptName = "EndOfStep"
             .Steps(3).Others.TakeSnapshot = True
-            .Steps(4).StepControls.Controlled = 3
+            .Steps(4).StepControls.Controlled = Controlled.ExprControl
             .Steps(4).StepControls.Expression = "B1.P > 2"
-            .Steps(5).StepControls.Controlled = 4
+            .Steps(5).StepControls.Controlled = Controlled.CondControl
             .Steps(5).StepControls.DependentStep = 4
         End With
 
@@ -312,7 +312,7 @@ Public Class ModelTests
     Public Sub GenerateRefusesAStepWithNoMonitoredVariable()
         Dim oApp As Host.Application = Open("Sample.flowsheet")
         Dim oData As New CycleData
-        NewCycle(oData, 2).Steps(2).StepControls.Controlled = 1
+        NewCycle(oData, 2).Steps(2).StepControls.Controlled = Controlled.VarControl
         Dim oOutput As New IO.StringWriter, oConsole As IO.TextWriter = Console.Out
         Console.SetOut(oOutput)
         Try
