@@ -14,7 +14,7 @@ Friend Class CycleControls
     Public LastCycle As Integer
     Public IsStartingCycle As Boolean
 
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Class_Initialize()
         MaxCycles = 1
         RecordIni = 1
         RecordFreq = 1
@@ -23,7 +23,7 @@ Friend Class CycleControls
 
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Class_Initialize()
     End Sub
 
 End Class

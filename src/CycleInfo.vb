@@ -56,7 +56,7 @@ Friend Class CycleInfo
     ''' Only the controls, description and flags get defaults here; Steps stays unset until first
     ''' read.
     ''' </summary>
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Class_Initialize()
         mvarCycleControls = New CycleControls
         mvarTaskControls = New TaskControls
         ' This placeholder text stays until a real description is assigned.
@@ -67,9 +67,9 @@ Friend Class CycleInfo
 
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Class_Initialize()
     End Sub
-    Private Sub Class_Terminate_Renamed()
+    Private Sub Class_Terminate()
         mvarTaskControls = Nothing
         mvarCycleControls = Nothing
         mvarSteps = Nothing

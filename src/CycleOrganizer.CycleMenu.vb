@@ -107,7 +107,7 @@ Partial Public Class CycleOrganizer
 #End Region
 #Region "Cycle Option Handling"
     Private Sub HandleCycleMenuItem(ByVal strItem As String)
-        Dim Intr As Interaction_Renamed
+        Dim Intr As InteractionInfo
         Dim oCycle As Object
 
         Dim iCycleNum As Integer

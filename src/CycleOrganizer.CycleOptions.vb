@@ -234,7 +234,7 @@ Partial Public Class CycleOrganizer
         Dim iCycle As Integer
         Dim oTask As Object
 
-        ' Precidure type?
+        ' Procedure type?
         If Not bInitialise Then Exit Sub
         If bStepUpdate Or bCycleUpdate Then Exit Sub
 
@@ -245,7 +245,7 @@ Partial Public Class CycleOrganizer
         tmrProgress.Enabled = True
         Application.DoEvents()
 
-        ' 3. Set options
+        ' Set options
         oSim.Options.MA48.UseTranspose = chkCycleOption_2.CheckState
         Application.DoEvents()
 

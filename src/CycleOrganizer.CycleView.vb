@@ -219,7 +219,7 @@ Partial Public Class CycleOrganizer
 
     End Sub
 
-    Private Sub mnuCycleItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuOptions.Click, mnuNew.Click, mnuGenrate.Click, mnuActivate.Click, mnuDeleteCycle.Click
+    Private Sub mnuCycleItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuOptions.Click, mnuNew.Click, mnuGenerate.Click, mnuActivate.Click, mnuDeleteCycle.Click
         Dim sender_mnu As ToolStripMenuItem
         sender_mnu = DirectCast(sender, ToolStripMenuItem)
         ' Each menu item's Tag names the command, so one handler serves all five items.

@@ -79,7 +79,7 @@ Partial Class CycleOrganizer
         Me.ContextCycle = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.mnuOptions = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuNew = New System.Windows.Forms.ToolStripMenuItem
-        Me.mnuGenrate = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuGenerate = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuActivate = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuDeleteCycle = New System.Windows.Forms.ToolStripMenuItem
         Me.stbMain = New System.Windows.Forms.StatusStrip
@@ -1015,7 +1015,7 @@ Partial Class CycleOrganizer
         '
         'ContextCycle
         '
-        Me.ContextCycle.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuOptions, Me.mnuNew, Me.mnuGenrate, Me.mnuActivate, Me.mnuDeleteCycle})
+        Me.ContextCycle.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuOptions, Me.mnuNew, Me.mnuGenerate, Me.mnuActivate, Me.mnuDeleteCycle})
         Me.ContextCycle.Name = "ContextCycle"
         Me.ContextCycle.Size = New System.Drawing.Size(145, 114)
         '
@@ -1033,12 +1033,12 @@ Partial Class CycleOrganizer
         Me.mnuNew.Tag = "New"
         Me.mnuNew.Text = "New Cycle"
         '
-        'mnuGenrate
+        'mnuGenerate
         '
-        Me.mnuGenrate.Name = "mnuGenrate"
-        Me.mnuGenrate.Size = New System.Drawing.Size(144, 22)
-        Me.mnuGenrate.Tag = "Generate"
-        Me.mnuGenrate.Text = "Generate Task"
+        Me.mnuGenerate.Name = "mnuGenerate"
+        Me.mnuGenerate.Size = New System.Drawing.Size(144, 22)
+        Me.mnuGenerate.Tag = "Generate"
+        Me.mnuGenerate.Text = "Generate Task"
         '
         'mnuActivate
         '

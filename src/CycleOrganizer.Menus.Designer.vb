@@ -5,7 +5,7 @@ Partial Class CycleOrganizer
     Friend WithEvents ContextCycle As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents mnuOptions As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuNew As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnuGenrate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuGenerate As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuActivate As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuDeleteCycle As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ContextStep As System.Windows.Forms.ContextMenuStrip

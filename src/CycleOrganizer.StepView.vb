@@ -79,7 +79,7 @@ Partial Public Class CycleOrganizer
                         End If
                     End If
                     If MsgBoxValue = MsgBoxResult.No Then
-                        For Each oInteraction As Interaction_Renamed In COData.Interactions
+                        For Each oInteraction As InteractionInfo In COData.Interactions
                             ' The new step is iFrom + fAdd.Button. Interactions.Item(X) is read by
                             ' interaction position in every step, so an unreplicated step needs
                             ' one zero entry per interaction before AdjustIntAdd walks them.
@@ -120,7 +120,7 @@ Partial Public Class CycleOrganizer
                     ' empty step 1 with a zero entry per interaction.
                     If COData.Cycles(CurrentCycle()).Steps.Count = 0 Then
                         COData.Cycles(CurrentCycle()).Steps.Add(0)
-                        For Each oInteraction As Interaction_Renamed In COData.Interactions
+                        For Each oInteraction As InteractionInfo In COData.Interactions
                             COData.Cycles(CurrentCycle()).Steps.Item(1).Interactions.Add(oInteraction.BlockPath, 0)
                         Next
                     End If

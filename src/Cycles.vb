@@ -14,7 +14,7 @@ Friend Class Cycles
         'Assumes: Tests if source and target are out of range or the same
         Dim StepTemp As StepInfo
         Dim ManipTemp As ManipVar
-        Dim Interaction As Interaction_Renamed
+        Dim Intr As InteractionInfo
         Dim StepInfoSource As StepInfo
         Dim ManipVarSource As ManipVar
         Dim CycTemp As CycleInfo
@@ -133,8 +133,8 @@ Friend Class Cycles
 
                     'NOTE: CREATE THE INTERACTIONS STRUCTURES FOR THE STEP
                     tail.Interactions.ClearAll()
-                    For Each Interaction In StepInfoSource.Interactions
-                        tail.Interactions.Add(Interaction.BlockPath, Interaction.InteractingStep)
+                    For Each Intr In StepInfoSource.Interactions
+                        tail.Interactions.Add(Intr.BlockPath, Intr.InteractingStep)
                     Next
                     StepInfoSource = Nothing
                 Next
@@ -155,17 +155,17 @@ Friend Class Cycles
         End While
     End Function
     Public Function Add(Optional ByVal sKey As String = "") As CycleInfo
-        Dim lNewctr As CycleInfo
-        lNewctr = New CycleInfo
+        Dim NewCycle As CycleInfo
+        NewCycle = New CycleInfo
         ' An empty key adds the item unkeyed. A key already in the collection makes Collection.Add
         ' throw.
         If Len(sKey) > 0 Then
-            mCol.Add(lNewctr, sKey)
+            mCol.Add(NewCycle, sKey)
         Else
-            mCol.Add(lNewctr)
+            mCol.Add(NewCycle)
         End If
-        Add = lNewctr
-        lNewctr = Nothing
+        Add = NewCycle
+        NewCycle = Nothing
     End Function
 
     Default Public ReadOnly Property Item(ByVal vntIndexKey As Object) As CycleInfo
@@ -185,14 +185,14 @@ Friend Class Cycles
     Public Sub Remove(ByVal vntIndexKey As Object)
         mCol.Remove(vntIndexKey)
     End Sub
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Class_Initialize()
         mCol = New Collection
     End Sub
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Class_Initialize()
     End Sub
-    Private Sub Class_Terminate_Renamed()
+    Private Sub Class_Terminate()
         mCol = Nothing
     End Sub
 End Class

@@ -71,7 +71,7 @@ End Class
 ''' <summary>
 ''' One flowsheet interaction seen from a step: the partner step, 0 when none.
 ''' </summary>
-Friend Class Interaction_Renamed
+Friend Class InteractionInfo
 
     Public BlockPath As String
     Public InteractingStep As Integer

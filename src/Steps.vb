@@ -24,7 +24,7 @@ Friend Class Steps
         Dim Source As StepInfo = Item(lSource)
         Dim Target As StepInfo = Item(lTarget)
         Dim Manip As ManipVar
-        Dim Intr As Interaction_Renamed
+        Dim Intr As InteractionInfo
 
         Target.Description = Source.Description
         Target.RefStep = Source.RefStep
@@ -88,17 +88,17 @@ End Class
 ''' interaction block; in a step each item also holds that step's partner step (0 when none).
 ''' </summary>
 Friend Class Interactions
-    Inherits ItemCollection(Of Interaction_Renamed)
+    Inherits ItemCollection(Of InteractionInfo)
 
-    Public Function Add(ByVal BlockPath As String, ByVal InteractingStep As Integer) As Interaction_Renamed
-        Dim NewIntr As New Interaction_Renamed With {.BlockPath = BlockPath, .InteractingStep = InteractingStep}
+    Public Function Add(ByVal BlockPath As String, ByVal InteractingStep As Integer) As InteractionInfo
+        Dim NewIntr As New InteractionInfo With {.BlockPath = BlockPath, .InteractingStep = InteractingStep}
         mCol.Add(NewIntr)
         Add = NewIntr
     End Function
 
     ''' <summary>True when the step has a partner in any interaction.</summary>
     Public Function Present() As Boolean
-        Dim Intr As Interaction_Renamed
+        Dim Intr As InteractionInfo
         For Each Intr In mCol
             If Intr.InteractingStep <> 0 Then Return True
         Next
@@ -107,7 +107,7 @@ Friend Class Interactions
 
     ''' <summary>True when the step has a partner earlier than step lStep.</summary>
     Public Function PresentP(ByVal lStep As Integer) As Boolean
-        Dim Intr As Interaction_Renamed
+        Dim Intr As InteractionInfo
         For Each Intr In mCol
             If Intr.InteractingStep <> 0 And Math.Abs(Intr.InteractingStep) < lStep Then Return True
         Next
@@ -144,11 +144,11 @@ Friend MustInherit Class ItemCollection(Of T)
     Public Sub Remove(ByVal vntIndexKey As Object)
         mCol.Remove(vntIndexKey)
     End Sub
-    Private Sub Class_Initialize_Renamed()
+    Private Sub Class_Initialize()
         mCol = New Collection
     End Sub
     Public Sub New()
         MyBase.New()
-        Class_Initialize_Renamed()
+        Class_Initialize()
     End Sub
 End Class

@@ -94,7 +94,7 @@ Public Class ModelTests
         Assert.Equal(1, oData.Cycles.Count)
         Assert.Equal(1, oData.Cycles(1).Steps.Count)
         Assert.True(oData.Cycles(1).CycleControls.ControlsReporting)
-        Assert.Equal("I1", oData.Interactions.Cast(Of Interaction_Renamed).Single().BlockPath)
+        Assert.Equal("I1", oData.Interactions.Cast(Of InteractionInfo).Single().BlockPath)
         Assert.Equal(0, oData.Cycles(1).Steps(1).Interactions(1).InteractingStep)
     End Sub
 
