@@ -50,8 +50,6 @@ Partial Public Class CycleOrganizer
         Dim Stm
         Dim oFM As Object
 
-        Dim iStatus As Integer
-
         UserControl_Initialize()
 
         oApp = DataStore.Application
@@ -94,11 +92,11 @@ Partial Public Class CycleOrganizer
         ' CSS flowsheets load and generate from the spec-variable dictionary instead of
         ' AMCurrentVars.
         If Not bIsCSS Then
-            iStatus = COData.LoadData(DataStore, AMCurrentVars)
+            COData.LoadData(DataStore, AMCurrentVars)
             COData.Generate(CycleNum, DataStore, AMCurrentVars)
 
         Else
-            iStatus = COData.LoadData(DataStore, cCSSSpecVars)
+            COData.LoadData(DataStore, cCSSSpecVars)
             COData.Generate(CycleNum, DataStore, cCSSSpecVars)
         End If
 

@@ -249,13 +249,11 @@ Partial Public Class CycleOrganizer
     Private Function GetBaseUOM(ByVal DataStore As Object, ByVal sVarPath As String) As String
         'PURPOSE: Return the SI units (base UOM) of a variable path
         Dim CurrentVar As Object
-        Dim sBaseUOM As String
 
         With DataStore.Application.Simulation.Flowsheet
             CurrentVar = .Resolve(sVarPath)
-            sBaseUOM = CurrentVar.Units("BaseUnits")
+            GetBaseUOM = CurrentVar.Units("BaseUnits")
         End With
-        GetBaseUOM = sBaseUOM
         CurrentVar = Nothing
     End Function
 

@@ -8,7 +8,6 @@ Imports System.Windows.Forms
 Imports System.Windows.Forms.Form
 Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win
-Imports Infragistics.Shared
 Imports System.Runtime.InteropServices
 Imports ADSIMShared.General
 
@@ -60,7 +59,7 @@ Partial Public Class CycleOrganizer
             ' Cleared before refilling so repeated calls do not duplicate entries.
             vlCol.ValueListItems.Clear()
             For Each sValue In oVar.ValidValues("Units")
-                vlCol.ValueListItems.Add(CType(sValue, Object), sValue)
+                vlCol.ValueListItems.Add(sValue, sValue)
             Next
         Catch ex As Exception
             Dim sError As String = ex.Message & vbNewLine & ex.Source & vbNewLine & ex.StackTrace
@@ -126,13 +125,13 @@ Partial Public Class CycleOrganizer
             sUnits = e.Cell.Text
             sCVal = e.Cell.Value.ToString
             ' An empty Tag means the column is not tied to a cycle and step, so nothing is saved.
-            If CType(e.Cell.Column, Infragistics.Shared.SubObjectBase).Tag = "" Then Exit Sub
+            If e.Cell.Column.Tag = "" Then Exit Sub
             ' The column Tag has the form "cycle|step"; for "2|3", nToolIDLen is 2, so the cycle
             ' is 2 and the step is 3. With no "|", Left gets a length of -1 and throws, which
             ' lands in the outer Catch.
-            nToolIDLen = InStr(1, CStr(CType(e.Cell.Column, Infragistics.Shared.SubObjectBase).Tag), "|")
-            nCycle = CInt(Strings.Left(CStr(CType(e.Cell.Column, Infragistics.Shared.SubObjectBase).Tag), nToolIDLen - 1))
-            nStep = CInt(Mid(CStr(CType(e.Cell.Column, Infragistics.Shared.SubObjectBase).Tag), nToolIDLen + 1))
+            nToolIDLen = InStr(1, CStr(e.Cell.Column.Tag), "|")
+            nCycle = CInt(Strings.Left(CStr(e.Cell.Column.Tag), nToolIDLen - 1))
+            nStep = CInt(Mid(CStr(e.Cell.Column.Tag), nToolIDLen + 1))
             ' The grid row index selects the Manipulated entry directly, so grid rows must stay in
             ' the same order as the Manipulated collection.
             PV = COData.Cycles(nCycle).Steps(nStep).Manipulated(nRow)

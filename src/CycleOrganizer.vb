@@ -125,7 +125,6 @@ Partial Public Class CycleOrganizer
     ''' Boolean fields start False on each new instance, so every flag here reads as unset until
     ''' code sets it.
     ''' </summary>
-    Private bHoldUpdate As Boolean
     Private bCycleUpdate As Boolean
     Private bStepUpdate As Boolean
     Private bDependsUpdate As Boolean
@@ -134,13 +133,6 @@ Partial Public Class CycleOrganizer
 
     Private bIsCSS As Boolean
     Private oCSSInfo As Object
-
-    ''' <summary>
-    ''' At class level, Dim declares Private fields, the same access as the fields around them.
-    ''' </summary>
-    Dim picture As Bitmap
-    Dim PrnPicWidth As Integer
-    Dim PrnPicHeight As Integer
 
     Private bLoadingComboBox As Boolean
 
@@ -152,6 +144,5 @@ Partial Public Class CycleOrganizer
     ''' </summary>
     Private Declare Unicode Sub keybd_event Lib "user32.dll" (ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Integer, ByVal dwExtraInfo As Integer)
     Private Declare Unicode Function SetWindowText Lib "user32.dll" Alias "SetWindowTextW" (ByVal hWnd As Integer, ByVal lpString As String) As Integer
-    Private tempValue As String
 
 End Class

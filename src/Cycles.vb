@@ -12,16 +12,13 @@ Friend Class Cycles
         'Inputs:  lSourceStep - source cyclegroup to duplicate from
         '         lTargetStep - destination cyclegroup to duplicate into
         'Assumes: Tests if source and target are out of range or the same
-        Dim StepTemp As StepInfo
         Dim ManipTemp As ManipVar
         Dim Intr As InteractionInfo
         Dim StepInfoSource As StepInfo
         Dim ManipVarSource As ManipVar
         Dim CycTemp As CycleInfo
         Dim CycleControlsSource As CycleControls
-        Dim TaskControlsSource As TaskControls
         Dim StepControlsSource As StepControls
-        Dim ManipVarSource2 As ManipVar
         Dim RampControlsSource As RampControls
 
 
@@ -53,22 +50,19 @@ Friend Class Cycles
                 CycleControlsSource = Nothing
 
                 'Note: COPY TASK CONTROLS INFORMATION
-                TaskControlsSource = CycTemp.TaskControls
                 ' The copy never inherits the source's generated or active state. Its task name
                 ' follows the "Cycle<n>" form that KillCycleTask searches for.
                 Me.Item(lTarget).TaskControls.Activated = False
                 Me.Item(lTarget).TaskControls.Generated = False
                 Me.Item(lTarget).TaskControls.TaskName = "Cycle" & CStr(lTarget)
-                TaskControlsSource = Nothing
 
                 'NOTE: ERASE BOGUS STEP NUMBER 0
                 Me.Item(lTarget).Steps.ClearAll()
 
                 'NOTE: INITIALIZE STEPS OF SRC CYCLE TO TARLGET CYCLE
                 Dim tail As StepInfo
-                For Each StepTemp In CycTemp.Steps
+                For Each StepInfoSource In CycTemp.Steps
                     tail = Me.Item(lTarget).Steps.Add(0)
-                    StepInfoSource = StepTemp
 
                     'NOTE: COPY STEPINFO INFORMATION
                     tail.Description = StepInfoSource.Description
@@ -108,16 +102,15 @@ Friend Class Cycles
 
                     'NOTE: CREATE THE MANIPULATED VARIABJLE STRUCTURE
                     For Each ManipVarSource In StepInfoSource.Manipulated
-                        ManipVarSource2 = ManipVarSource
                         ' Add takes path, value, units and spec only. UOM factors and ramp data
                         ' must be set afterwards or they keep their defaults.
-                        ManipTemp = tail.Manipulated.Add(ManipVarSource2.VarPath, ManipVarSource2.Value, ManipVarSource2.Units, ManipVarSource2.Spec)
-                        ManipTemp.BaseUOM = ManipVarSource2.BaseUOM
-                        ManipTemp.UOMMult = ManipVarSource2.UOMMult
-                        ManipTemp.UOMOffset = ManipVarSource2.UOMOffset
+                        ManipTemp = tail.Manipulated.Add(ManipVarSource.VarPath, ManipVarSource.Value, ManipVarSource.Units, ManipVarSource.Spec)
+                        ManipTemp.BaseUOM = ManipVarSource.BaseUOM
+                        ManipTemp.UOMMult = ManipVarSource.UOMMult
+                        ManipTemp.UOMOffset = ManipVarSource.UOMOffset
 
                         'Note:INSERT RAMPCONTROL INFO
-                        RampControlsSource = ManipVarSource2.RampControls
+                        RampControlsSource = ManipVarSource.RampControls
                         ManipTemp.RampControls.RampType = RampControlsSource.RampType
                         ManipTemp.RampControls.RampTime.Value = RampControlsSource.RampTime.Value
                         ManipTemp.RampControls.RampTime.Units = RampControlsSource.RampTime.Units
@@ -126,7 +119,6 @@ Friend Class Cycles
                         ManipTemp.RampControls.RampTime.UOMOffset = RampControlsSource.RampTime.UOMOffset
                         ManipTemp.RampControls.TargetValue = RampControlsSource.TargetValue
                         RampControlsSource = Nothing
-                        ManipVarSource2 = Nothing
 
                     Next
                     ManipTemp = Nothing
@@ -136,7 +128,6 @@ Friend Class Cycles
                     For Each Intr In StepInfoSource.Interactions
                         tail.Interactions.Add(Intr.BlockPath, Intr.InteractingStep)
                     Next
-                    StepInfoSource = Nothing
                 Next
                 tail = Nothing
                 CycTemp = Nothing

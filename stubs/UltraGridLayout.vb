@@ -2,14 +2,6 @@
 ' members CycleOrganizer calls. Column settings are written straight into the inner DataGridView.
 Imports System.Collections.ObjectModel
 
-Namespace Infragistics.Shared
-
-    Public MustInherit Class SubObjectBase
-        Public Property Tag As Object
-    End Class
-
-End Namespace
-
 Namespace Infragistics.Win
 
     ' Items a drop-down cell offers: a data value stored in the cell and the text the list shows.
@@ -200,7 +192,7 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Public Class UltraGridColumn
-        Inherits Infragistics.Shared.SubObjectBase
+        Public Property Tag As Object
 
         Private ReadOnly grid As UltraGrid
         Private columnList As ValueList
