@@ -159,7 +159,7 @@ Public Class EditingTests
                 Assert.Equal(SELROLOR.Controlled.TimeControl, oSteps(1).StepControls.Controlled)
                 Assert.Equal(0, oSteps(2).Interactions(1).InteractingStep)
 
-                ' A pair stored with signed partners keeps its signs when a step goes in below it.
+                ' A pair stored with signed partners keeps its signs when a step goes in before it.
                 .tbsSteps.SelectedIndex = 1
                 Dialogs.Answer("After", "No", "Before", "No")
                 .MIAddStep.PerformClick()

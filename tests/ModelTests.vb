@@ -226,8 +226,7 @@ Public Class ModelTests
         oData.DeleteCycle(2, oBlock, Nothing)
         Assert.Equal(2, oData.Cycles(1).CycleControls.NextCycle)
         Assert.Equal(1, oData.Cycles(2).CycleControls.LastCycle)
-        Dim oTasks As Object() = oApp.Simulation.Flowsheet.Tasks
-        Assert.Equal({"Cycle1", "Cycle2"}, oTasks.Select(Function(t) CStr(t.Name)).OrderBy(Function(s) s))
+        Assert.Equal({"Cycle1", "Cycle2"}, oApp.Simulation.Flowsheet.Tasks.Select(Function(t) t.Name).OrderBy(Function(s) s))
         Dim oCycle2 As Object = oApp.Simulation.Flowsheet.Resolve("Cycle2")
         Assert.Contains("RUNS WHEN CO.HandOver == 2", CStr(oCycle2.Text))
         Assert.False(oCycle2.Active)
@@ -323,7 +322,7 @@ Public Class ModelTests
         Assert.Contains("step 2 has no monitored variable", oOutput.ToString())
         Assert.True(oData.CyclesErrors)
         Assert.False(oData.Cycles(1).TaskControls.Generated)
-        Assert.Empty(CType(oApp.Simulation.Flowsheet.Tasks, Object()))
+        Assert.Empty(oApp.Simulation.Flowsheet.Tasks)
     End Sub
 
     <Theory>

@@ -3,7 +3,7 @@ Option Strict Off
 ''' <summary>Generating, activating and chaining cycle tasks, the script call and CSS mode.</summary>
 Public Class TaskTests
 
-    ''' <summary>Cycle 1 on the sample, stored with a time step of 30 s, as an earlier version left it.</summary>
+    ''' <summary>Cycle 1 on the sample as version Version stored it, its step 1 lasting 30 s.</summary>
     Private Shared Function StoredCycle(ByVal Version As String) As Func(Of String, String)
         Return Function(s) s.Replace("CO.COVersion" & vbTab & "String" & vbTab, "CO.COVersion" & vbTab & "String" & vbTab & Version) _
                             .Replace("CO.NumDefCycles" & vbTab & "Int32" & vbTab & "0", "CO.NumDefCycles" & vbTab & "Int32" & vbTab & "1") &
@@ -170,7 +170,7 @@ Public Class TaskTests
                 .MIGenerate.PerformClick()
                 .MIOptions.PerformClick()
                 User.Click(.chkCycleOption_2)
-                Assert.Equal("Steady State", CStr(oSession.App.Simulation.RunMode))
+                Assert.Equal("Steady State", oSession.App.Simulation.RunMode)
                 Assert.True(CBool(oSession.Flowsheet.Global.CSSModelSwitchOn.Value))
                 Assert.True(oSession.Flowsheet.Resolve("Cycle2").Active)
                 Assert.False(oSession.Flowsheet.Resolve("Cycle1").Active)
@@ -180,7 +180,7 @@ Public Class TaskTests
                 User.Click(.chkCycleOption_2)
                 Assert.True(Dialogs.Shown("maximum number of variable"))
                 Assert.Equal(50, CInt(oSession.App.Simulation.Options.Nonlinear.MaxVarStep))
-                Assert.Equal("Dynamic", CStr(oSession.App.Simulation.RunMode))
+                Assert.Equal("Dynamic", oSession.App.Simulation.RunMode)
             End With
         End Using
     End Sub
