@@ -35,7 +35,7 @@ Partial Public Class CycleOrganizer
                         ' and not those that go on with a digit, which belong to cycle 10 and up.
                         ' The exact name is left to the first loop, which also requires
                         ' IsEventTask. With Option Compare Text the prefix test ignores case.
-                        If Len(oTemp.Name) > Len(sTaskname) And Not Char.IsDigit(oTemp.Name, Len(sTaskname)) Then
+                        If Len(oTemp.Name) > Len(sTaskname) AndAlso Not Char.IsDigit(oTemp.Name, Len(sTaskname)) Then
                             If Microsoft.VisualBasic.Left(oTemp.Name, Len(sTaskname)) = sTaskname Then
                                 oFlow.DeleteTask(oTemp.Name)
                             End If

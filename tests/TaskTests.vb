@@ -24,10 +24,12 @@ Public Class TaskTests
                 Assert.Equal("Deactivate Cycle", .MIActivate.Text)
 
                 oSession.Flowsheet.CreateTask("Cycle10", "TASK Cycle10 RUNS AT 0" & vbLf & "END")
+                oSession.Flowsheet.CreateTask("Cycle2", "TASK Cycle2 RUNS AT 0" & vbLf & "END")
                 Dialogs.Answer("After", "No")
                 .MIAddStep.PerformClick()
                 Assert.Null(oSession.TaskText("Cycle1"))
                 Assert.NotNull(oSession.TaskText("Cycle10"))
+                Assert.NotNull(oSession.TaskText("Cycle2"))
                 Assert.Equal("Generate Cycle", .stbMain_Active.Text)
                 Assert.False(.MIActivate.Enabled)
                 Assert.Contains("Please re-generate the cyclic task.", oSession.Output)
